@@ -91,7 +91,7 @@ Public Class frmInicio
     Dim Version As String = System.Reflection.Assembly.GetEntryAssembly.GetName.Version.ToString
 
     Dim objLic As New TorlaRia.clsLic2("PLACEHOLDER_LICENSE_PASSWORD")
-    Dim key As String = objLic.GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy.pKey_MitaNo)
+    Dim key As String = objLic.GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy.SysaTro_PDF_SOLROLIA)
 
     Dim idioma As String = ""
     Try

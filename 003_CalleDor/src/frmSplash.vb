@@ -55,7 +55,7 @@ Public Class frmSplash
                     oBindingP.Security.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport
                     Dim WSAdmProducto As WSLTAdminProductos.IProductos = New WSLTAdminProductos.ProductosClient(oBindingP, New System.ServiceModel.EndpointAddress(vServiceUrlp))
 
-                    Dim cKey As String = New TorlaRia.clsLic2("LICENSE_KEY_PLACEHOLDER").GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy._6)
+                    Dim cKey As String = New TorlaRia.clsLic2("LICENSE_KEY_PLACEHOLDER").GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy.SysaTro_PDF_SOLROLIA)
                     Dim cValid As String = WSAdmProducto.ComprobarAccesoProducto(ds.Tables(0).Rows(0)("ID_CLIENTE"), 15, cKey)
                     ellaLia.clsUtils.Logs(cValid, mApplicationDlg.pRuta)
                     ' An empty answer is the only success value. A reply containing the exact
@@ -289,7 +289,7 @@ Public Class frmSplash
                         'la comproabcion del servidor esta activa , en caso contrario los permisos quedan bloqueados y no accesibles
                         If DateDiff(DateInterval.Hour, dLastModify, Now) < 24 AndAlso iCode > 1 Then Throw New Exception
 
-                        Dim cKey As String = New TorlaRia.clsLic2("LICENSE_KEY_PLACEHOLDER").GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy._6)
+                        Dim cKey As String = New TorlaRia.clsLic2("LICENSE_KEY_PLACEHOLDER").GeneraKEY("SolroLia", 1, TorlaRia.clsLic2.EnumDummy.SysaTro_PDF_SOLROLIA)
                         cTextoResponse = WSAdmProducto.ComprobarAccesoProducto(oCredencial.pIdCliente, 15, cKey)
                         bOnline = True
 

@@ -15,22 +15,17 @@ Partial Public Class LTCombinacion
     Private strTrasladoCopia As String
 
 
-    Public Event onGetValueCampo(pCampo As String, pIndice As Integer, Valor As Object)
-    Public Event onBeginCombinaRegistro(Indice As Integer)
-    Public Event onEndCombinaRegistro(Indice As Integer)
-    Public Event onBeginCombinaRegistroIterativo(Indice As Integer, Plantilla As Wordprocessing.Document)
-    Public Event onEndCombinaRegistroIterativo(Indice As Integer, Plantilla As Wordprocessing.Document)
-    Public Event onBeginCombinaFilaRegistroIterativo(Indice As Integer, Plantilla As Wordprocessing.Document)
-    Public Event onEndCombinaFilaRegistroIterativo(Indice As Integer, Plantilla As Wordprocessing.Document)
+    Public Event onGetValueCampo As onGetValueCampoEventHandler
+    Public Event onBeginCombinaRegistro As onBeginCombinaRegistroEventHandler
+    Public Event onEndCombinaRegistro As onEndCombinaRegistroEventHandler
+    Public Event onBeginCombinaRegistroIterativo As onBeginCombinaRegistroIterativoEventHandler
+    Public Event onEndCombinaRegistroIterativo As onEndCombinaRegistroIterativoEventHandler
+    Public Event onBeginCombinaFilaRegistroIterativo As onBeginCombinaFilaRegistroIterativoEventHandler
+    Public Event onEndCombinaFilaRegistroIterativo As onEndCombinaFilaRegistroIterativoEventHandler
 
 
     Dim m_oDicIterativo As New Dictionary(Of String, Wordprocessing.Document)
 
-    Public Enum EnumTipoServidor
-        Postgres
-        SQLServer
-        AccessDB
-    End Enum
     Dim _TipoServidor As EnumTipoServidor? = Nothing
     Public Property TipoServidor() As EnumTipoServidor?
         Get
