@@ -1059,7 +1059,7 @@ Public Class clsOneDrive
                         ' local counter, so the loop resumes wherever the session says data is
                         ' still missing. Brackets and quotes are stripped so that a single
                         ' "start-end" pair remains for the split.
-                        iByteStart = CType(nextRange.Split(New [Char]() {"-"})(0), [Long])
+                        iByteStart = CType(nextRange.Split(New [Char]() {"-"})(0), Long)
 
                         'Definir fin de iteración
                         If iByteStart + bytesPart <= CDbl(nextRange.Split(New [Char]() {"-"})(1)) Then
@@ -1072,7 +1072,7 @@ Public Class clsOneDrive
 
                         Else
 
-                            iByteEnd = CType(nextRange.Split(New [Char]() {"-"})(1), [Long])
+                            iByteEnd = CType(nextRange.Split(New [Char]() {"-"})(1), Long)
 
                         End If
 
