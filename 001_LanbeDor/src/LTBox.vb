@@ -15,6 +15,8 @@ Public Class LTBox
         Hora = 8
         FechaCalendario = 9
         IBAN = 10
+        Entero = 11
+        TipoNumeric = 12
     End Enum
 
     '-----Enumeración de errores-----
@@ -578,7 +580,7 @@ Handles LTTextbox.KeyPress
         txtBox = CType(sender, TextBox)
 
         Select Case mTipoDato
-            Case enumTipoDato.Numero, enumTipoDato.Moneda
+            Case enumTipoDato.Numero, enumTipoDato.Moneda, enumTipoDato.Entero, enumTipoDato.TipoNumeric
                 If Char.IsDigit(e.KeyChar) Then
                     'Es numérico'
                     e.Handled = False
@@ -725,7 +727,7 @@ Handles LTTextbox.KeyDown
         Try
             Dim args As EventArgs
             ''  Cuidado Con el Selection.  No contempla efecto espejo'
-            If CType(e.KeyCode = Keys.Delete, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda) Then
+            If CType(e.KeyCode = Keys.Delete, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric) Then
                 ' Delete with the caret on the comma removes the comma and every decimal after it.
                 ' Example: "12,34" with the caret at 2 gives "12".
                 If Me.LTTextbox.Text.Contains(",") Then
@@ -736,7 +738,7 @@ Handles LTTextbox.KeyDown
                     End If
                 End If
             End If
-            If CType(e.KeyCode = Keys.Back, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda) Then
+            If CType(e.KeyCode = Keys.Back, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric) Then
                 If CType(sender.selectionstart > 0, Boolean) = True Then
                     ' Backspace right after the comma removes the decimal digits that follow the
                     ' caret.
@@ -1023,7 +1025,7 @@ Handles LTTextbox.DoubleClick
                 If mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario Then
                     Dim datFecha As DateTime = DateTime.Parse(strDato)
                     strDato = datFecha.ToString(mFormato)
-                ElseIf mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Then
+                ElseIf mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric Then
                     ' A lone "-" is formatted as 0. Double.Parse uses the current culture's
                     ' separators.
                     strDato = Double.Parse(IIf(strDato = "-", 0, strDato)).ToString(mFormato)
@@ -1039,7 +1041,7 @@ Handles LTTextbox.DoubleClick
 
     Private Sub QuitaFormato()
         ' Quitamos los separadores de miles
-        If TipoDato = enumTipoDato.Numero Or TipoDato = enumTipoDato.Moneda Then
+        If TipoDato = enumTipoDato.Numero Or TipoDato = enumTipoDato.Moneda Or TipoDato = enumTipoDato.Entero Or TipoDato = enumTipoDato.TipoNumeric Then
             LTTextbox.Text = LTTextbox.Text.Replace(".", "")
         End If
     End Sub
@@ -1316,19 +1318,19 @@ Handles LTTextbox.DoubleClick
         ' Valida el número completo de cuenta
         ' Si el número tiene el formato CCC, muestra un mensaje y convierte a IBAn
         Dim strcadena As String
-        Dim myIBan As IbanLibrary.IbanCOM
-        Dim Result As IbanLibrary.StatusData
+        Dim myIBan As IbanNet.IbanValidator
+        Dim Result As IbanNet.ValidationResult
         If CuentaIBAN.Length > 0 Then
             strcadena = Replace(CuentaIBAN, " ", "")
-            myIBan = New IbanLibrary.IbanCOM
+            myIBan = New IbanNet.IbanValidator
             ' A 20-digit value that passes the CCC check is converted to a Spanish IBAN. strcadena
             ' keeps the converted value even if the user answers No, so CheckIban below checks
             ' that converted IBAN. Answering Yes also sets Value, which reformats the text.
             If Len(strcadena) = 20 Then
                 If IsNumeric(strcadena) Then
                     ' Si es numérico, miramos si es CCC.
-                    If myIBan.CompruebaCCC(strcadena) Then
-                        strcadena = myIBan.CalIban(strcadena, "ES")
+                    If fnValidaCCC(Mid(strcadena, 1, 4) & "/" & Mid(strcadena, 5, 4) & "/" & Mid(strcadena, 9, 2) & "/" & Mid(strcadena, 11)) Then
+                        strcadena = New IbanNet.Builders.IbanBuilder().WithCountry(IbanNet.Registry.IbanRegistry.Default("ES")).WithBankAccountNumber(strcadena).Build()
                         If MsgBox("El valor introducido corresponde a un valor CCC , ¿Desea convertirlo automáticamente a IBAN?", MsgBoxStyle.YesNo, "Pregunta") = MsgBoxResult.Yes Then
                             CuentaIBAN = strcadena
                             Me.Value = CuentaIBAN
@@ -1336,7 +1338,7 @@ Handles LTTextbox.DoubleClick
                     End If
                 End If
             End If
-            Result = myIBan.CheckIban(strcadena, True)
+            Result = myIBan.Validate(strcadena)
             If Result.IsValid = False Then
                 Return False
             Else
@@ -1419,7 +1421,7 @@ Handles LTTextbox.DoubleClick
                 Else
                     fnValor = CDec("0")
                 End If
-            Case enumTipoDato.Numero
+            Case enumTipoDato.Numero, enumTipoDato.Entero, enumTipoDato.TipoNumeric
                 If strValor = "" Then strValor = "0"
                 strValor = Replace(strValor, ".", "") ' Para formato alemán
                 ' With no decimals allowed, Numero is returned as Long, otherwise as Double.
