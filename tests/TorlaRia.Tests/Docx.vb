@@ -1,0 +1,21 @@
+''' <summary>Builds small .docx packages in memory for the tests.</summary>
+Module Docx
+    Public Function Crear(ParamArray parrafos() As W.Paragraph) As MemoryStream
+        Dim ms As New MemoryStream()
+        Using doc As WordprocessingDocument = WordprocessingDocument.Create(ms, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            doc.AddMainDocumentPart().Document = New W.Document(New W.Body(parrafos))
+        End Using
+        Return ms
+    End Function
+
+    Public Function Parrafo(texto As String) As W.Paragraph
+        Return New W.Paragraph(New W.Run(New W.Text(texto) With {.Space = DocumentFormat.OpenXml.SpaceProcessingModeValues.Preserve}))
+    End Function
+
+    Public Function Texto(doc As Stream) As String
+        doc.Position = 0
+        Using d As WordprocessingDocument = WordprocessingDocument.Open(doc, False)
+            Return String.Join("|", d.MainDocumentPart.Document.Body.Elements(Of W.Paragraph).Select(Function(p) p.InnerText))
+        End Using
+    End Function
+End Module
