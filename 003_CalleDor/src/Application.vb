@@ -311,7 +311,7 @@ Public Class Application
         If cNombreArchivo = "" Then Return ""
 
         Dim cHashVersion As String = svrWSLTAdminUpdate.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cNombreArchivo.ToUpper().Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
-        Dim crypto As Security.Cryptography.SHA1 = Security.Cryptography.SHA1.Create()
+        Dim crypto As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create()
 
 
         If oUpdate.VerifyHash(crypto, cNombreArchivo, cHashVersion) = False Then

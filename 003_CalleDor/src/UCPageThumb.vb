@@ -29,7 +29,7 @@ Public Class UCPageThumb
         chkPage.Text = cText
         ' DoEvents runs pending messages before the constructor returns, so other handlers can run
         ' at this point.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
     End Sub
 
     'Creamos un usercontrol con la imagen

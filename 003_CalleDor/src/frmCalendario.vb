@@ -1,12 +1,12 @@
 Imports ellaLia
 Public Class frmCalendario
     Private m_oDateSelected As Date
-    Private mApplicationDlg As ellaLia.Application
-    Public Property pApplicationDlg() As ellaLia.Application
+    Private mApplicationDlg As Application
+    Public Property pApplicationDlg() As Application
         Get
             Return mApplicationDlg
         End Get
-        Set(value As ellaLia.Application)
+        Set(value As Application)
             mApplicationDlg = value
         End Set
     End Property
@@ -17,7 +17,7 @@ Public Class frmCalendario
         End Get
     End Property
 
-    Public Sub New(oApplicationDlg As ellaLia.Application)
+    Public Sub New(oApplicationDlg As Application)
         InitializeComponent()
         mApplicationDlg = oApplicationDlg
     End Sub

@@ -25,6 +25,7 @@ Public Class frmDatosCliente
         End Get
         Set(ByVal value As frmSplash)
             m_oParent = value
+            mApplication = value.mApplicationDlg.mApplication
         End Set
     End Property
     ''' <summary>

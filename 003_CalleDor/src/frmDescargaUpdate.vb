@@ -134,11 +134,11 @@ Public Class frmDescargaUpdate
 
         pbPorcentaje.Progreso = nProgressPercentage
         lblPorcentaje.Text = pbPorcentaje.Progreso & " %"
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         ' Bytes are shown as KB, e.g. 1,536,000 bytes gives "1,500".
         lblTotal.Text = My.Resources.resTotalDescargado & " " & CStr((nBytesReceived / 1024.0).ToString("#,##0") & " " & My.Resources.resTo & " " & (nTotalBytesToReceive / 1024.0).ToString("#,##0")) & " KB"
         lblTotal.Refresh()
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
     End Sub
 

@@ -8,16 +8,16 @@ Imports ellaLia.clsUtils
 Public Class frmError
 
 #Region "Declaraciones"
-    Dim mApplicationDlg As ellaLia.Application
+    Dim mApplicationDlg As Application
     Dim m_cMensaje As String = ""
 #End Region
 
 #Region "Propiedades"
-    Public Property pApplicationDlg() As ellaLia.Application
+    Public Property pApplicationDlg() As Application
         Get
             pApplicationDlg = mApplicationDlg
         End Get
-        Set(ByVal Value As ellaLia.Application)
+        Set(ByVal Value As Application)
             mApplicationDlg = Value
         End Set
     End Property
@@ -32,7 +32,7 @@ Public Class frmError
 #End Region
 
 #Region "INICIO-DLG CONTROL DE ERRORES"
-    Sub New(ByVal mApplication As ellaLia.Application, ByVal cMensajeError As String)
+    Sub New(ByVal mApplication As Application, ByVal cMensajeError As String)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         ' Set before Load, which copies the message into txtError.

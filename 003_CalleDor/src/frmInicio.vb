@@ -66,7 +66,7 @@ Public Class frmInicio
           With .Document
             Try
               Dim elemento = .GetElementById("conectar").DomElement
-              Dim anchor = DirectCast(elemento, mshtml.HTMLAnchorElement)
+              Dim anchor = DirectCast(elemento, mshtml.DispHTMLAnchorElement)
               anchor.setAttribute("href", Me.PaginaOnline, 1)
             Catch ex As Exception
             End Try

@@ -4,7 +4,7 @@ Imports ellaLia
 ''' pclsSolroLiaSharp before showing it, because Load already uses them.
 ''' </summary>
 Public Class frmSelectEscaner
-    Private mApplication As Application
+    Private mApplication As ellaLia.Application
     Private mParent As frmDocumentos
     Private mclsGeneraOCRPDF As clsGeneraPDF
     Private m_bMultiEscaneo As Boolean = False
@@ -55,11 +55,11 @@ Public Class frmSelectEscaner
         End Set
     End Property
 
-    Public Property pApplication As Application
+    Public Property pApplication As ellaLia.Application
         Get
             pApplication = mApplication
         End Get
-        Set(value As Application)
+        Set(value As ellaLia.Application)
             mApplication = value
         End Set
     End Property

@@ -62,7 +62,7 @@ Public Class frmSeparaPDFs
         Dim mValue As Decimal = CDec(100 / m_nTotalPages)
         Dim i As Integer = 1
         m_oParent.pbMitaNo.Progreso = 0
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         ' Runs once per thumbnail in the parent, not over nTotalPages; i is the 1-based page
         ' number.
         For j = 0 To mParent.oPanelPaginas.Controls.Count - 1
@@ -77,11 +77,11 @@ Public Class frmSeparaPDFs
                 m_oParent.pbMitaNo.Progreso = 100
                 m_oParent.pbProgreso.Progreso = 100
             End Try
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         Next
         m_oParent.pbMitaNo.Progreso = 100
         m_oParent.pbProgreso.Progreso = 100
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         lblTotalPaginas.Text = mParent.oPanelPaginas.Controls.Count.ToString
         ' Bytes to megabytes, e.g. 3,145,728 bytes gives 3.00. The size is that of the parent's
