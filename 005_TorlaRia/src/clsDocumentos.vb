@@ -46,6 +46,8 @@ Public Class clsDocumentos
     ''' </summary>
     Public Function LTDir(strRuta As String, Optional idFolderParent As String = "", Optional Patron As String = "", Optional showTrashed As Boolean = False) As DataSet
         Select Case _TipoAlmacenamiento
+            Case EnumTipoAlmacenamiento.GDrive
+                Return New clsGDrive(_ConnectionString, "Google_AuthToken", _CtaGoogle, _Token, _CacheActivo, _UnidadDrive).GetDir(strRuta, idFolderParent, Patron, showTrashed)
             Case EnumTipoAlmacenamiento.RemotoSQL
                 Throw New NotSupportedException("El almacenamiento RemotoSQL no está disponible en clsDocumentos.")
         End Select

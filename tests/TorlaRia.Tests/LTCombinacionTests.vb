@@ -110,6 +110,9 @@ Public Class LTCombinacionTests
         Assert.Equal({"(Sin membrete)", "carta"}, lista.Select(Function(m) m.Nombre))
         Assert.Equal(carpeta & "\carta.docx", lista(1).Fichero)
         Assert.Equal("docx", lista(1).Extension)
+        ' Google Drive storage stops at the Chilkat unlock, which the replacement refuses.
+        Dim gdrive As New LTCombinacion(LTCombinacion.EnumTipoServidor.SQLServer, clsDocumentos.EnumTipoAlmacenamiento.GDrive, "", "cuenta", "token")
+        Assert.Throws(Of clsGDrive.ExcepcionSinConexion)(Function() gdrive.GetMembretes(carpeta))
     End Sub
 
     <Fact>
