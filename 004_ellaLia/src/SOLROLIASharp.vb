@@ -210,7 +210,7 @@ Public Class SOLROLIASharp
 
             If cRutaReparada <> "" Then
                 Try
-                    IO.File.Delete(cRutaReparada)
+                    File.Delete(cRutaReparada)
                 Catch ex As Exception
 
                 End Try
@@ -278,7 +278,7 @@ Public Class SOLROLIASharp
 
             If cRutaReparada <> "" Then
                 Try
-                    IO.File.Delete(cRutaReparada)
+                    File.Delete(cRutaReparada)
                 Catch ex As Exception
 
                 End Try
@@ -303,7 +303,7 @@ Public Class SOLROLIASharp
 
         If cRutaReparada <> "" Then
             Try
-                IO.File.Delete(cRutaReparada)
+                File.Delete(cRutaReparada)
             Catch ex As Exception
 
             End Try
@@ -429,7 +429,7 @@ Public Class SOLROLIASharp
         SaveFile(cRutaAux, cRutaFile, clsLTSavePDF.eQuality.Ninguna, , clsLTSavePDF.eTypePdf.PDF1A)
 
         Try
-            IO.File.Delete(cRutaAux)
+            File.Delete(cRutaAux)
         Catch ex As Exception
 
         End Try

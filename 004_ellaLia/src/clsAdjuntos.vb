@@ -3,11 +3,11 @@ Imports TorlaRia.clsTools
 Imports iTextSharp.text.pdf
 
 Public Class clsAdjuntos
-    Private m_oApplication As Patagames.Pdf.Net.Application
+    Private m_oApplication As Application
     Public Sub New()
         MyBase.New()
     End Sub
-    Public Sub New(ByVal mApplication As Patagames.Pdf.Net.Application)
+    Public Sub New(ByVal mApplication As Application)
         MyBase.New()
         m_oApplication = mApplication
     End Sub

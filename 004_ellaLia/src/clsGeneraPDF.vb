@@ -546,9 +546,9 @@ Public Class clsGeneraPDF
         mNsOCR.Img_LoadFromMemory(mImgObj, oImgBytes, oImgBytes.Length)
 
     End Sub
-    Public Sub Img_SaveToMemory(ByRef oBytes As Byte(), ByVal flags As Integer)
-        mNsOCR.Img_SaveToMemory(mImgObj, oBytes, 0, flags)
-    End Sub
+    Public Function Img_SaveToMemory(ByRef oBytes As Byte(), ByVal flags As Integer) As Integer
+        Return mNsOCR.Img_SaveToMemory(mImgObj, oBytes, 0, flags)
+    End Function
     Public Sub ShowError(ByVal nCode As Long)
         Dim strError As String = GetError(nCode, True)
         If My.Application.UICulture.ToString <> "es-ES" Then

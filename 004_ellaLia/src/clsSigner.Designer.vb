@@ -10,18 +10,18 @@ Imports System.Security.Cryptography.X509Certificates
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.Pkcs
 
-Imports LT.Org.BouncyCastle.Cms
-Imports LT.Org.BouncyCastle.X509
-Imports LT.Org.BouncyCastle.Security
-Imports LT.Org.BouncyCastle.Tsp
-Imports LT.Org.BouncyCastle.Asn1
-Imports LT.Org.BouncyCastle.Crypto
-Imports LT.Org.BouncyCastle.Math
+Imports Org.BouncyCastle.Cms
+Imports Org.BouncyCastle.X509
+Imports Org.BouncyCastle.Security
+Imports Org.BouncyCastle.Tsp
+Imports Org.BouncyCastle.Asn1
+Imports Org.BouncyCastle.Crypto
+Imports Org.BouncyCastle.Math
 
-Imports LT.Org.BouncyCastle.Asn1.Tsp
-Imports LT.Org.BouncyCastle.Tsp.Tests
-Imports LT.Org.BouncyCastle.Asn1.Cmp
-Imports LT.Org.BouncyCastle.Asn1.Cms
+Imports Org.BouncyCastle.Asn1.Tsp
+Imports Org.BouncyCastle.Tsp.Tests
+Imports Org.BouncyCastle.Asn1.Cmp
+Imports Org.BouncyCastle.Asn1.Cms
 
 Imports System.Net
 
@@ -119,7 +119,7 @@ Public Class clsSigner
     Public Function oListSignatures(ByVal cSourcePDF As String) As List(Of clsInfoCertificado)
         Dim pdfReader As New iTextSharp.text.pdf.PdfReader(cSourcePDF)
         Dim af As iTextSharp.text.pdf.AcroFields = pdfReader.AcroFields
-        Dim Names As ArrayList = af.GetSignatureNames()
+        Dim Names = af.GetSignatureNames()
         Dim nCounter As Integer = 1
         Dim lSignatures As New List(Of clsInfoCertificado)
         For Each Name As String In Names
@@ -146,10 +146,10 @@ Public Class clsSigner
     Public Function SignHashed(mApplication As Application, nPage As Integer, oCertificate As X509Certificate2, cSourcePDF As String, cTargetPDF As String, Optional eHash As eHash = eHash.SHA1, Optional bVisibleSignature As Boolean = False, Optional nLowerLeftX As Long = 0, Optional nLowerLeftY As Long = 0, Optional nUpperRightX As Long = 0, Optional nUpperRightY As Long = 0, Optional bLockChanges As Boolean = False, Optional cReason As String = "", Optional cLocation As String = "", Optional oTVisualityType As PdfSignatureAppearance.SignatureRender = Nothing, Optional oImageFirma As iTextSharp.text.Image = Nothing) As Boolean
         Try
             Dim bnCertParser As New X509CertificateParser
-            Dim bnCerts As LT.Org.BouncyCastle.X509.X509Certificate() = {bnCertParser.ReadCertificate(oCertificate.RawData)}
+            Dim bnCerts As Org.BouncyCastle.X509.X509Certificate() = {bnCertParser.ReadCertificate(oCertificate.RawData)}
 
             Dim reader = New PdfReader(cSourcePDF)
-            Dim outStream As New System.IO.FileStream(mApplication.Config.RutaTemp & "tempSign2.pdf", System.IO.FileMode.Create)
+            Dim outStream As New System.IO.FileStream(cTargetPDF, System.IO.FileMode.Create)
             Dim oSignatureAppeareance As PdfSignatureAppearance = PdfStamper.CreateSignature(reader, outStream, Nothing, mApplication.Config.RutaTemp & "tempSign.pdf", True).SignatureAppearance
 
             If (bVisibleSignature = True) Then
@@ -171,7 +171,7 @@ Public Class clsSigner
             End If
             oSignatureAppeareance.Acro6Layers = True
 
-            Dim signature As New PdfSignature(PdfName.ADOBE_PPKLITE, PdfName.ADBE_PKCS7_DETACHED)
+            Dim signature As New PdfSignature(PdfName.AdobePpklite, PdfName.AdbePkcs7Detached)
             signature.Date = New PdfDate(oSignatureAppeareance.SignDate)
             signature.Name = PdfPKCS7.GetSubjectFields(bnCerts(0)).GetField("CN")
 
@@ -185,7 +185,7 @@ Public Class clsSigner
 
             Dim estimatedSize As Integer = 20000
 
-            Dim exc As New Hashtable
+            Dim exc As New System.util.NullValueDictionary(Of PdfName, Integer)
             exc(PdfName.CONTENTS) = (estimatedSize * 2) + 2
 
 
@@ -249,7 +249,7 @@ Public Class clsSigner
         Dim output As Byte() = SignedCms.Encode()
 
         Dim oCmsSignedData = New CmsSignedData(output)
-        Dim list = New ArrayList()
+        Dim list = New List(Of SignerInformation)
         Dim [oids] = "1.2.840.113549.1.9.16.2.14" ' OID for id-aa-signatureTimeStampToken 
 
 
@@ -261,7 +261,7 @@ Public Class clsSigner
             Dim tsToken = clsSigner.GetTimestampToken(TspAlgorithms.Sha256, "http://tsa.izenpe.com", "", "", md, error_Renamed)
 
 
-            Dim unauthAttributes As Hashtable = New Hashtable()
+            Dim unauthAttributes As New Dictionary(Of DerObjectIdentifier, Object)
 
             Dim input As Asn1InputStream = New Asn1InputStream(tsToken)
 
@@ -269,9 +269,9 @@ Public Class clsSigner
 
             Dim setBut = New DerSet(token)
 
-            Dim attribute = New LT.Org.BouncyCastle.Asn1.Cms.Attribute(New DerObjectIdentifier([oids]), setBut)
+            Dim attribute = New Org.BouncyCastle.Asn1.Cms.Attribute(New DerObjectIdentifier([oids]), setBut)
 
-            unauthAttributes.Add([oids], attribute)
+            unauthAttributes.Add(New DerObjectIdentifier([oids]), attribute)
 
             Dim attributes = New AttributeTable(unauthAttributes)
 
