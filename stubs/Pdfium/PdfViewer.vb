@@ -13,6 +13,7 @@ Namespace Patagames.Pdf.Net.Controls.WinForms
         Inherits FlowLayoutPanel
         Private mDocument As PdfDocument
         Private mViewMode As ViewModes = ViewModes.Vertical
+        Private mCurrentIndex As Integer
 
         Public Sub New()
             FlowDirection = FlowDirection.TopDown
@@ -41,19 +42,14 @@ Namespace Patagames.Pdf.Net.Controls.WinForms
             End Set
         End Property
 
-        Private mCurrentIndex As Integer = 0
-        ''' <summary>Current page (0-based): shown alone in SinglePage, scrolled into view in Vertical.</summary>
+        ''' <summary>The page shown (0-based): the only one in SinglePage, scrolled to in Vertical.</summary>
         Public Property CurrentIndex As Integer
             Get
                 Return mCurrentIndex
             End Get
             Set(value As Integer)
                 mCurrentIndex = value
-                If mViewMode = ViewModes.SinglePage Then
-                    ShowPages()
-                ElseIf value < Controls.Count Then
-                    ScrollControlIntoView(Controls(value))
-                End If
+                If mViewMode = ViewModes.SinglePage Then ShowPages() Else ScrollControlIntoView(Controls(value))
             End Set
         End Property
 
@@ -66,7 +62,7 @@ Namespace Patagames.Pdf.Net.Controls.WinForms
                 oCtrl.Dispose()
             Next
             If mDocument Is Nothing Then Return
-            For Each oPage In mDocument.Pages.Skip(If(mViewMode = ViewModes.SinglePage, mCurrentIndex, 0)).Take(If(mViewMode = ViewModes.SinglePage, 1, mDocument.Pages.Count))
+            For Each oPage In If(mViewMode = ViewModes.SinglePage, {mDocument.Pages(mCurrentIndex)}, mDocument.Pages.ToArray())
                 Using oBmp As New PdfBitmap(CInt(oPage.Width), CInt(oPage.Height), False)
                     oPage.Render(oBmp, New Rectangle(0, 0, oBmp.Image.Width, oBmp.Image.Height), Enums.PageRotate.Normal, Enums.RenderFlags.FPDF_LCD_TEXT)
                     Controls.Add(New PictureBox With {.Image = New Bitmap(oBmp.Image), .SizeMode = PictureBoxSizeMode.AutoSize, .BorderStyle = BorderStyle.FixedSingle})
