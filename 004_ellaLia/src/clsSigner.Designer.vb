@@ -150,7 +150,7 @@ Public Class clsSigner
 
             Dim reader = New PdfReader(cSourcePDF)
             Dim outStream As New System.IO.FileStream(cTargetPDF, System.IO.FileMode.Create)
-            Dim oSignatureAppeareance As PdfSignatureAppearance = PdfStamper.CreateSignature(reader, outStream, Nothing, mApplication.Config.RutaTemp & "tempSign.pdf", True).SignatureAppearance
+            Dim oSignatureAppeareance As PdfSignatureAppearance = PdfStamper.CreateSignature(reader, outStream, Nothing, Nothing, True).SignatureAppearance
 
             If (bVisibleSignature = True) Then
                 oSignatureAppeareance.SetVisibleSignature(New iTextSharp.text.Rectangle(nLowerLeftX, nLowerLeftY, nUpperRightX, nUpperRightY), nPage, Nothing)
@@ -225,6 +225,7 @@ Public Class clsSigner
 
             dic2.Put(PdfName.CONTENTS, New PdfString(outc2).SetHexWriting(True))
             oSignatureAppeareance.Close(dic2)
+            outStream.Close()
 
             Return True
         Catch ex As Exception
