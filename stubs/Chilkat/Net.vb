@@ -64,7 +64,7 @@ Friend Module Net
             err = ""
             Return r
         Catch ex As Exception
-            err = ex.ToString()
+            err = method & " " & url & ": " & ex.ToString()
             Return Nothing
         End Try
     End Function

@@ -1,0 +1,91 @@
+Imports System.Text
+
+Public Class NubeTests
+    Implements IDisposable
+
+    Private ReadOnly a As Byte() = Encoding.UTF8.GetBytes("primero")
+    Private ReadOnly b As String
+
+    Public Sub New()
+        b = Path.Combine(Nube.Datos(), "b_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(b, "segundo")
+        Chilkat.Global.UnlockedByTest = True
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Chilkat.Global.UnlockedByTest = False
+    End Sub
+
+    Private Shared Function Ficheros(ds As DataSet) As String()
+        Return ds.Tables("DOCUMENTOS").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FICHERO"))).OrderBy(Function(x) x).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub AmazonS3()
+        ' The bucket does not exist yet: the region lookup gives "", as the code takes it; CrearBucket makes it.
+        Dim s3 As New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
+        s3.CrearBucket(Nube.Bucket, "eu-west-1")
+        s3 = New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
+        Assert.True(s3.CrearDirectorio("", "Docs"))
+        s3.GuardarFichero(a, "Docs\a.txt")
+        s3.GuardarFichero(b, "Docs\b.txt")
+        Assert.Equal({"a.txt", "b.txt"}, Ficheros(s3.getDir("Docs", "")))
+        Assert.Equal(a, s3.DescargarFichero("Docs\a.txt"))
+        Dim local = Path.Combine(Nube.Datos(), "b_bajado.txt")
+        s3.DescargarFichero("Docs\b.txt", local)
+        Assert.Equal("segundo", File.ReadAllText(local))
+        Assert.True(s3.CopiarFichero("Docs\a.txt", "Docs\copia de a.txt"))
+        s3.CambiarNombreFichero("Docs\b.txt", "Docs\c.txt")
+        Assert.Equal({"a.txt", "c.txt", "copia de a.txt"}, Ficheros(s3.getDir("Docs", "")))
+        s3.RenombrarCarpeta("Docs", "Archivo")
+        Assert.False(s3.ExisteDirectorio("Docs"))
+        Assert.Equal(a, s3.DescargarFichero("Archivo\copia de a.txt"))
+        ' A missing key: the size lookup (HEAD) gets 404 and throws before any download.
+        Assert.Throws(Of Exception)(Function() s3.DescargarFichero("Archivo\b.txt"))
+        s3.BorrarFichero("Archivo\a.txt")
+        s3.BorrarDirectorio("Archivo")
+        Assert.Empty(Ficheros(s3.getDir("", "")))
+    End Sub
+
+    <Fact>
+    Public Sub GoogleDrive()
+        Chilkat.Global.UnlockedByTest = False
+        Assert.Throws(Of clsGDrive.ExcepcionSinConexion)(Function() New clsGDrive("", "Google_AuthToken", "ana@example.com", "token", False))
+        Chilkat.Global.UnlockedByTest = True
+        Dim g As New clsGDrive("", "Google_AuthToken", "ana@example.com", "token", False)
+        g.CrearDirectorio("", "Docs")
+        Assert.NotEqual("", g.CrearDirectorio("", "Archivo"))
+        g.GuardarFichero(a, "Docs\a.txt")
+        Dim idB = g.GuardarFichero(b, "Docs\b.txt")
+        Assert.Equal({"a.txt", "b.txt"}, Ficheros(g.GetDir("Docs", "")))
+        Assert.Equal(a, g.DescargarFichero("Docs\a.txt"))
+        g.MoverFichero("Docs\b.txt", "Archivo\b.txt")
+        Assert.Equal({"b.txt"}, Ficheros(g.GetDir("Archivo", "")))
+        Dim doc = g.CompartirFichero(idB, "luis@example.com")
+        Assert.Equal(idB, doc.pIdFile)
+        Assert.Contains(idB, doc.pLink)
+        g.BorrarFichero("Docs\a.txt")
+        g.BorrarDirectorio("Archivo")
+        Assert.Empty(Ficheros(g.GetDir("Docs", "")))
+        Assert.False(g.ExisteDirectorio("Archivo"))
+    End Sub
+
+    <Fact>
+    Public Sub OneDrive()
+        Chilkat.Global.UnlockedByTest = False
+        Assert.Throws(Of clsOneDrive.ExcepcionSinConexion)(Function() New clsOneDrive("token"))
+        Chilkat.Global.UnlockedByTest = True
+        Dim o As New clsOneDrive("token")
+        o.GuardarFichero(a, "Docs/a.txt")
+        o.GuardarFichero(b, "Docs/b.txt")
+        Assert.NotEqual("", o.CrearDirectorio("Docs", "Archivo"))
+        Assert.Equal({"a.txt", "Archivo", "b.txt"}, Ficheros(o.LTDir("Docs", "")))
+        Assert.Equal(a, o.DescargarFichero("Docs/a.txt"))
+        Assert.True(o.MoverItem("Docs/b.txt", "Docs/Archivo/b.txt"))
+        Assert.Equal({"b.txt"}, Ficheros(o.LTDir("Docs/Archivo", "")))
+        Assert.StartsWith("https://", o.CompartirFichero("Docs/Archivo/b.txt").pLink)
+        Assert.True(o.BorrarDirOrFile("Docs/a.txt"))
+        Assert.True(o.BorrarDirOrFile("Docs/Archivo"))
+        Assert.Empty(Ficheros(o.LTDir("Docs", "")))
+    End Sub
+End Class
