@@ -46,7 +46,7 @@ Friend Module Ftp
                                 Continue Do
                             End If
                             say("150 Opening BINARY mode data connection")
-                            Dim d = If(pasv IsNot Nothing, pasv.AcceptTcpClient(), New TcpClient())
+                            Dim d = If(pasv IsNot Nothing, pasv.AcceptTcpClient(), New TcpClient(New IPEndPoint(CType(c.Client.LocalEndPoint, IPEndPoint).Address, 0)))
                             If pasv Is Nothing Then d.Connect(dataAddr)
                             Using ds = d.GetStream()
                                 Dim b = File.ReadAllBytes(f)
