@@ -32,6 +32,7 @@ Public Class HttpRequest
     Friend Body As Byte()
 
     Public Sub AddHeader(name As String, value As String)
+        Headers.RemoveAll(Function(h) String.Equals(h.Key, name, StringComparison.OrdinalIgnoreCase))
         Headers.Add(New KV(name, value))
     End Sub
     Public Sub AddParam(name As String, value As String)

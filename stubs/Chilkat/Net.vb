@@ -24,12 +24,26 @@ Friend Class RespData
 End Class
 
 Friend Module Net
-    ''' <summary>Sends one request; Nothing (and err) when no response came back.</summary>
+    ''' <summary>Sends a request (following redirects if asked); Nothing (and err) when no response came back.</summary>
     Public Function Send(method As String, url As String, headers As IEnumerable(Of KeyValuePair(Of String, String)), body As Byte(), follow As Boolean, ByRef err As String) As RespData
+        Dim r = Send1(method, url, headers, body, err)
+        Dim hops = 0
+        While follow AndAlso r IsNot Nothing AndAlso hops < 10 AndAlso {301, 302, 303, 307, 308}.Contains(r.Status) AndAlso r.Header("Location") IsNot Nothing
+            Dim nxt As New Uri(New Uri(url), r.Header("Location"))
+            If r.Status <= 303 Then method = "GET" : body = Nothing
+            If nxt.Host <> New Uri(url).Host Then headers = headers.Where(Function(h) h.Key.ToLower <> "authorization" AndAlso h.Key.ToLower <> "host").ToList()
+            url = nxt.AbsoluteUri
+            r = Send1(method, url, headers, body, err)
+            hops += 1
+        End While
+        Return r
+    End Function
+
+    Private Function Send1(method As String, url As String, headers As IEnumerable(Of KeyValuePair(Of String, String)), body As Byte(), ByRef err As String) As RespData
         Try
             Dim req = CType(WebRequest.Create(url), HttpWebRequest)
             req.Method = method
-            req.AllowAutoRedirect = follow
+            req.AllowAutoRedirect = False
             For Each h In headers
                 Select Case h.Key.ToLower
                     Case "content-type" : req.ContentType = h.Value

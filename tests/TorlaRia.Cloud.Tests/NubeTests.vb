@@ -20,12 +20,17 @@ Public Class NubeTests
         Return ds.Tables("DOCUMENTOS").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FICHERO"))).OrderBy(Function(x) x).ToArray()
     End Function
 
+    ''' <summary>The bucket, made by CrearBucket when missing (the region is read when the instance is made).</summary>
+    Private Shared Function NuevoS3() As clsAmazonCloud
+        Dim s3 As New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
+        If s3.ExisteBucket(Nube.Bucket) Then Return s3
+        s3.CrearBucket(Nube.Bucket, "eu-west-1")
+        Return New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
+    End Function
+
     <Fact>
     Public Sub AmazonS3()
-        ' The bucket does not exist yet: the region lookup gives "", as the code takes it; CrearBucket makes it.
-        Dim s3 As New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
-        s3.CrearBucket(Nube.Bucket, "eu-west-1")
-        s3 = New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.Bucket)
+        Dim s3 = NuevoS3()
         Assert.True(s3.CrearDirectorio("", "Docs"))
         s3.GuardarFichero(a, "Docs\a.txt")
         s3.GuardarFichero(b, "Docs\b.txt")
@@ -87,5 +92,25 @@ Public Class NubeTests
         Assert.True(o.BorrarDirOrFile("Docs/a.txt"))
         Assert.True(o.BorrarDirOrFile("Docs/Archivo"))
         Assert.Empty(Ficheros(o.LTDir("Docs", "")))
+    End Sub
+
+    <Fact>
+    Public Sub FicherosGrandesEnTrozos()
+        Dim grande = Path.Combine(Nube.Datos(), "grande.bin")
+        File.WriteAllBytes(grande, Enumerable.Range(0, 5 * 1024 * 1024 + 1000).Select(Function(i) CByte(i Mod 253)).ToArray())
+        Dim bajado = grande & ".bajado"
+        Dim s3 = NuevoS3()
+        s3.GuardarFicheroStream(grande, "Grandes\g.bin")
+        Assert.Equal(File.ReadAllBytes(grande), s3.DescargarFichero("Grandes\g.bin"))
+        Dim g As New clsGDrive("", "Google_AuthToken", "ana@example.com", "token", False)
+        g.CrearDirectorio("", "Grandes")
+        Dim id = g.GuardarFicheroStream(grande, "Grandes\g.bin")
+        Assert.Equal(bajado, g.DescargarFicheroStream(bajado, "Grandes\g.bin", id))
+        Assert.Equal(File.ReadAllBytes(grande), File.ReadAllBytes(bajado))
+        Dim o As New clsOneDrive("token")
+        Assert.NotEqual("", o.GuardarFicheroStream(grande, "Grandes/g.bin"))
+        File.Delete(bajado)
+        o.DescargarFicheroStream(bajado, "Grandes/g.bin")
+        Assert.Equal(File.ReadAllBytes(grande), File.ReadAllBytes(bajado))
     End Sub
 End Class
