@@ -212,6 +212,10 @@ Friend Module S3
         End If
         Dim dir = IO.Path.Combine(root, bucket)
         Dim regionFile = IO.Path.Combine(root, bucket & ".region")
+        If key = "" AndAlso rq.Has("policy") AndAlso Directory.Exists(dir) Then
+            File.WriteAllBytes(IO.Path.Combine(root, bucket & ".policy"), rq.Body)
+            Return New Reply(204)
+        End If
         If key = "" AndAlso rq.Method = "PUT" Then
             If Directory.Exists(dir) Then Return Err(409, "BucketAlreadyOwnedByYou")
             Directory.CreateDirectory(dir)
@@ -227,6 +231,7 @@ Friend Module S3
                 If Directory.GetFiles(dir).Length > 0 Then Return Err(409, "BucketNotEmpty")
                 Directory.Delete(dir)
                 File.Delete(regionFile)
+                File.Delete(IO.Path.Combine(root, bucket & ".policy"))
                 Return New Reply(204)
             End If
             If rq.Method = "GET" Then Return List(rq, dir, bucket)

@@ -31,6 +31,7 @@ Public Class NubeTests
     <Fact>
     Public Sub AmazonS3()
         Dim s3 = NuevoS3()
+        Assert.Contains(Nube.Bucket & "_eu-west-1", s3.GetBuckets())
         Assert.True(s3.CrearDirectorio("", "Docs"))
         s3.GuardarFichero(a, "Docs\a.txt")
         s3.GuardarFichero(b, "Docs\b.txt")
