@@ -82,6 +82,7 @@ Public Class frmDocumentos
     Public Sub AbrirDocumento(ByVal cRuta As String)
         Ocupado(My.Resources.resTitleCargando)
         Try
+            cRuta = PdfDeWord(cRuta)
             PdfViewer1.CloseDocument()
             mclsPdfViewer = mApplication.newPdfViewer(mApplication, cRuta)
             pRutaFicheroTemporal = mclsPdfViewer.pRutaFicheroTemporal
@@ -93,8 +94,7 @@ Public Class frmDocumentos
             lblFicheroEdicion.Text = IO.Path.GetFileName(cRuta)
             m_bGuardado = True
         Catch ex As Exception
-            clsUtils.Logs(ex.Message, mApplicationDlg.pRuta)
-            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.resTitleError)
+            InformarError(ex)
         Finally
             Libre()
         End Try
