@@ -81,7 +81,7 @@ Public Class UCPageThumb
     End Sub
 
     Private Sub UCPage_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        picImg.Image.Dispose()
+        If picImg.Image IsNot Nothing Then picImg.Image.Dispose()
         picImg.Image = Nothing
     End Sub
 
