@@ -18,10 +18,15 @@ Public Class SigningTests
         If Not known Then File.AppendAllText("/etc/hosts", "127.0.0.1 " & name & vbLf)
     End Sub
 
+    ' Waits (up to a minute) while another test run holds the port.
     Private Shared Function StartStandIn(exe As String, args As String) As Process
-        Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Bin, exe) & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Assert.Contains("listening", p.StandardOutput.ReadLine())
-        Return p
+        For i = 1 To 60
+            Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Bin, exe) & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            If If(p.StandardOutput.ReadLine(), "").Contains("listening") Then Return p
+            p.WaitForExit()
+            Threading.Thread.Sleep(1000)
+        Next
+        Throw New TimeoutException(exe & " could not listen")
     End Function
 
     Private Shared Sub StopStandIn(p As Process)
