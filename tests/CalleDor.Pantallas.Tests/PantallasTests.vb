@@ -75,12 +75,12 @@ Public Class PantallasTests
     <Fact>
     Public Sub ElInformeSigueAbiertoSiNoSePuedeEnviar()
         ApuntaAqui("127.0.0.1", "mail.avisos.example")
-        Espera(Function() Not Escucha(25), 10000)
         Dim app = Conectada()
         File.WriteAllText(app.pRuta & "roto.pdf", "no es un PDF")
         Using frm = AbreMain(app)
             Dim oFallo As Exception = Nothing, bAbierto As Boolean
             Dim Vistos = ConModales(Sub() Documentos(frm).AbrirDocumento(app.pRuta & "roto.pdf"), Sub(f)
+                                                                                                       Espera(Function() Not Escucha(25), 10000)
                                                                                                        Try
                                                                                                            Boton(f, "bkOK").PerformClick()
                                                                                                        Catch ex As Exception
