@@ -294,7 +294,7 @@ Public Class Application
     End Function
 
     Public Sub Finalizar()
-        Finalize()
+        RaiseEvent Close(Me)
     End Sub
     Public Function GetNuevaVersion() As String
         Dim cNP As String

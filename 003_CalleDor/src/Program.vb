@@ -7,6 +7,10 @@ Module Program
     <STAThread()>
     Sub Main(ByVal args As String())
         System.Windows.Forms.Application.EnableVisualStyles()
+        If args.Length > 0 AndAlso args(0).ToUpper() = "/WCF" Then
+            clsServidorLTPDF.Servir(If(args.Length > 1, args(1), clsServidorLTPDF.DireccionPorDefecto))
+            Return
+        End If
         Dim app As New Application(False)
         Dim frm As frmMain
         Try

@@ -166,11 +166,13 @@ Public Class frmDocumentos
     End Sub
 
     ''' <summary>
-    ''' WCF mode: the host files the document under nId; here it is saved in place (or through
-    ''' Save As) so that the host finds it at pRutaFicheroPrincipal.
+    ''' WCF mode: files the document under record nId, in the host's suggested folder
+    ''' (pSugerirRuta), with the name asked by frmPedirNombreFichero, which lists the folder.
     ''' </summary>
     Public Sub AsociaDocumento(ByVal nId As Long, ByVal eTipo As Application.eTipoAsociacion)
-        Guardar(clsLTSavePDF.eQuality.Standard, False)
+        Dim frm = mApplicationDlg.newfrmPedirNombreFichero(mApplicationDlg, nId, mApplicationDlg.pSugerirRuta, IO.Path.GetFileName(pRutaFicheroPrincipal))
+        frm.ShowDialog()
+        If frm.pNombreFichero IsNot Nothing Then GuardarEn(IO.Path.Combine(mApplicationDlg.pSugerirRuta, frm.pNombreFichero), clsLTSavePDF.eQuality.Standard, clsLTSavePDF.eTypePdf.Normal)
     End Sub
 
     Public Sub Ocupado(Optional ByVal cMsg As String = "")
