@@ -46,14 +46,14 @@ Public Class clsWcfSysaTroAdv
             If _wcfSysaTroAdv_ServidorNegocios Is Nothing Then
                 _wcfSysaTroAdv_IdentificadorSesion = New Random().Next(1, 9999)
                 CargarWcfSysaTroAdv()
-                Dim URI As String = "net.pipe://localhost/" & System.Windows.Forms.SystemInformation.UserName & "/SOLROLIA/" + _wcfSysaTroAdv_IdentificadorSesion
+                Dim URI As String = If(System.Configuration.ConfigurationManager.AppSettings("WcfSysaTroAdv"), "net.pipe://localhost/") & System.Windows.Forms.SystemInformation.UserName & "/SOLROLIA/" + _wcfSysaTroAdv_IdentificadorSesion
                 Dim datSysaTroAdv As New NetNamedPipeBinding(NetNamedPipeSecurityMode.None) With {
                     .OpenTimeout = New TimeSpan(2, 0, 0),
                     .ReceiveTimeout = New TimeSpan(2, 0, 0),
                     .CloseTimeout = New TimeSpan(2, 0, 0),
                     .SendTimeout = New TimeSpan(2, 0, 0)
                 }
-                Dim _wcfSysaTroAdv_ServidorNegocios As New wcfSysaTroAdv.ServidorSysaTroClient(datSysaTroAdv, New EndpointAddress(URI))
+                Dim _wcfSysaTroAdv_ServidorNegocios As New wcfSysaTroAdv.ServidorSysaTroClient(If(URI.StartsWith("net.pipe"), datSysaTroAdv, clsServidorLTPDF.Enlace(URI)), New EndpointAddress(URI))
                 Try
                     _wcfSysaTroAdv_ServidorNegocios.Inicializa(0, "ADV")
                 Catch ex As Exception
