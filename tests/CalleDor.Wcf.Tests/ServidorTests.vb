@@ -106,4 +106,19 @@ Public Class ServidorTests
         End Try
     End Sub
 
+    ''' <summary>The host's PDF/A export: modal waits and answers "" (or the error), and the conversion is listed for polling.</summary>
+    <Fact>
+    Public Sub ExportarAPDF_AEscribePdfAYLaDejaEnLaLista()
+        Dim app As New CalleDor.Application(True, NuevaRuta(False))
+        Dim oServidor As New clsServidorLTPDF(app)
+        Assert.Equal(-1L, oServidor.LastDocument())
+        Assert.Equal("", oServidor.ExportarAPDF_ACONOCR(NuevoPdf(app.pRuta & "doc.pdf", 3), app.pRuta & "pdfa.pdf", True))
+        Assert.Equal(0L, oServidor.LastDocument())
+        Assert.False(oServidor.ConvirtiendoDocumento(0))
+        Assert.Equal(3, Patagames.Pdf.Net.PdfDocument.Load(app.pRuta & "pdfa.pdf").Pages.Count)
+        Assert.Contains("pdfaid:part", File.ReadAllText(app.pRuta & "pdfa.pdf"))
+        Assert.NotEqual("", oServidor.ExportarAPDF_ACONOCR(app.pRuta & "falta.pdf", app.pRuta & "x.pdf", True))
+        Assert.Equal(1L, oServidor.LastDocument())
+    End Sub
+
 End Class
