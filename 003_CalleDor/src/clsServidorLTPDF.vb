@@ -112,10 +112,10 @@ Public Class clsServidorLTPDF
         Return oTarea
     End Function
 
-    ''' <summary>Name of the last open SolroLia window, or "".</summary>
+    ''' <summary>Name of the last open top-level SolroLia window, or "".</summary>
     Public Function GetVentanaActiva() As String Implements WcfSolroLia.ILTPDF.GetVentanaActiva
         Return EnHilo(Function()
-                          Dim frm = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType() IsNot GetType(Form))
+                          Dim frm = System.Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.TopLevel AndAlso f.GetType() IsNot GetType(Form))
                           Return If(frm Is Nothing, "", frm.Name)
                       End Function)
     End Function

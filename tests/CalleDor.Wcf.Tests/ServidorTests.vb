@@ -72,6 +72,9 @@ Public Class ServidorTests
         Dim frm As New frmMain(app) With {.pOpenDoc = NuevoPdf(app.pRuta & "doc.pdf", 2)}
         frm.Show()
         Dim doc As frmDocumentos = frm.tbControl.TabPages(0).Controls(0)
+        Assert.Equal({"SolroLia"}, frm.tbControl.TabPages.Cast(Of TabPage).Select(Function(t) t.Text))
+        Assert.Equal(2, doc.PdfViewer1.Document.Pages.Count)
+        Assert.Equal("frmMain", New clsServidorLTPDF(app).GetVentanaActiva())
         doc.m_bGuardado = False
         Dim Listados As String() = Nothing
         ConDialogos(Sub() frm.CerrarApp(), Function(f)
