@@ -9,7 +9,7 @@ Imports System.Threading.Tasks
 ''' thread it was made on, since they open forms. The address's scheme picks the binding (net.pipe,
 ''' net.tcp, http).
 ''' </summary>
-<ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, ConcurrencyMode:=ConcurrencyMode.Reentrant)>
+<ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, ConcurrencyMode:=ConcurrencyMode.Multiple)>
 Public Class clsServidorLTPDF
     Implements WcfSolroLia.ILTPDF
 
