@@ -34,50 +34,49 @@ Module Program
         Loop
     End Function
 
+    ' One request per connection (answered with "Connection: close"): Mono's client can hang on a kept-alive https
+    ' connection after "100 Continue".
     Private Sub Serve(oClient As TcpClient)
         Try
             Using oSsl As New SslStream(oClient.GetStream())
                 oSsl.AuthenticateAsServer(mCert, False, System.Security.Authentication.SslProtocols.Tls12, False)
+                Dim cLine = ReadLine(oSsl)
+                If String.IsNullOrEmpty(cLine) Then Return
+                Dim aReq = cLine.Split(" "c)
+                Dim oHeaders As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
                 Do
-                    Dim cLine = ReadLine(oSsl)
-                    If String.IsNullOrEmpty(cLine) Then Exit Do
-                    Dim aReq = cLine.Split(" "c)
-                    Dim oHeaders As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-                    Do
-                        Dim cHeader = ReadLine(oSsl)
-                        If String.IsNullOrEmpty(cHeader) Then Exit Do
-                        Dim i = cHeader.IndexOf(":"c)
-                        oHeaders(cHeader.Substring(0, i).Trim()) = cHeader.Substring(i + 1).Trim()
-                    Loop
-                    If oHeaders.ContainsKey("Expect") Then Send(oSsl, "HTTP/1.1 100 Continue" & vbCrLf & vbCrLf, Nothing)
-                    Dim aBody(If(oHeaders.ContainsKey("Content-Length"), CInt(oHeaders("Content-Length")), 0) - 1) As Byte
-                    Dim n = 0
-                    While n < aBody.Length
-                        Dim r = oSsl.Read(aBody, n, aBody.Length - n)
-                        If r = 0 Then Exit Do
-                        n += r
-                    End While
-                    Dim cPath = Uri.UnescapeDataString(aReq(1).Split("?"c)(0))
-                    Dim cStatus = "200 OK", cMime = "text/xml; charset=utf-8", aOut As Byte()
-                    If aReq(0) = "GET" Then
-                        Dim oMatch = Regex.Match(cPath, "^/(\w+)/Updates/([^/]+)$")
-                        Dim cFile = If(oMatch.Success, Path.Combine(mData, "Updates", oMatch.Groups(2).Value), "")
-                        If File.Exists(cFile) Then
-                            aOut = File.ReadAllBytes(cFile)
-                            cMime = "application/octet-stream"
-                        Else
-                            cStatus = "404 Not Found" : cMime = "text/plain" : aOut = Encoding.ASCII.GetBytes("not found")
-                        End If
-                    Else
-                        aOut = Soap(Path.GetFileName(cPath), aBody, cStatus)
-                    End If
-                    Console.WriteLine(aReq(0) & " " & cPath & " -> " & cStatus)
-                    Send(oSsl, "HTTP/1.1 " & cStatus & vbCrLf & "Content-Type: " & cMime & vbCrLf & "Content-Length: " & aOut.Length & vbCrLf & vbCrLf, aOut)
-                    If oHeaders.ContainsKey("Connection") AndAlso oHeaders("Connection").ToLower() = "close" Then Exit Do
+                    Dim cHeader = ReadLine(oSsl)
+                    If String.IsNullOrEmpty(cHeader) Then Exit Do
+                    Dim i = cHeader.IndexOf(":"c)
+                    oHeaders(cHeader.Substring(0, i).Trim()) = cHeader.Substring(i + 1).Trim()
                 Loop
+                If oHeaders.ContainsKey("Expect") Then Send(oSsl, "HTTP/1.1 100 Continue" & vbCrLf & vbCrLf, Nothing)
+                Dim aBody(If(oHeaders.ContainsKey("Content-Length"), CInt(oHeaders("Content-Length")), 0) - 1) As Byte
+                Dim n = 0
+                While n < aBody.Length
+                    Dim r = oSsl.Read(aBody, n, aBody.Length - n)
+                    If r = 0 Then Return
+                    n += r
+                End While
+                Dim cPath = Uri.UnescapeDataString(aReq(1).Split("?"c)(0))
+                Dim cStatus = "200 OK", cMime = "text/xml; charset=utf-8", aOut As Byte()
+                If aReq(0) = "GET" Then
+                    Dim oMatch = Regex.Match(cPath, "^/(\w+)/Updates/([^/]+)$")
+                    Dim cFile = If(oMatch.Success, Path.Combine(mData, "Updates", oMatch.Groups(2).Value), "")
+                    If File.Exists(cFile) Then
+                        aOut = File.ReadAllBytes(cFile)
+                        cMime = "application/octet-stream"
+                    Else
+                        cStatus = "404 Not Found" : cMime = "text/plain" : aOut = Encoding.ASCII.GetBytes("not found")
+                    End If
+                Else
+                    aOut = Soap(Path.GetFileName(cPath), aBody, cStatus)
+                End If
+                Console.WriteLine(Now.ToString("HH:mm:ss.fff") & " " & aReq(0) & " " & cPath & " -> " & cStatus)
+                Send(oSsl, "HTTP/1.1 " & cStatus & vbCrLf & "Content-Type: " & cMime & vbCrLf & "Content-Length: " & aOut.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf, aOut)
             End Using
         Catch ex As Exception
-            Console.WriteLine("connection: " & ex.Message)
+            Console.WriteLine(Now.ToString("HH:mm:ss.fff") & " connection: " & ex.Message)
         Finally
             oClient.Close()
         End Try
