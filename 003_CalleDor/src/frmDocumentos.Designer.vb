@@ -33,7 +33,23 @@ Partial Class frmDocumentos
         Me.pbMitaNo = New LanbeDor.LTProgressBar()
         Me.opImg = New System.Windows.Forms.OpenFileDialog()
         Me.sfdGuardar = New System.Windows.Forms.SaveFileDialog()
+        Me.mnuDocumentos = New System.Windows.Forms.MenuStrip()
+        Me.mnuUnir = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSeparar = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSepararPaginas = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSepararAuto = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSellos = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuInsertarSello = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSelloPredeterminado = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuGestionarSellos = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuFirmar = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuEscanear = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuEscanearNuevo = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuEscanearAnadir = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuOpcionesOCR = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuIdiomasOCR = New System.Windows.Forms.ToolStripMenuItem()
         Me.pnlHerramientas.SuspendLayout()
+        Me.mnuDocumentos.SuspendLayout()
         Me.pnlEstado.SuspendLayout()
         Me.oPanelLoading.SuspendLayout()
         Me.SuspendLayout()
@@ -128,6 +144,43 @@ Partial Class frmDocumentos
         '
         resources.ApplyResources(Me.sfdGuardar, "sfdGuardar")
         '
+        'mnuDocumentos
+        '
+        Me.mnuDocumentos.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuUnir, Me.mnuSeparar, Me.mnuSellos, Me.mnuFirmar, Me.mnuEscanear})
+        resources.ApplyResources(Me.mnuDocumentos, "mnuDocumentos")
+        Me.mnuDocumentos.Name = "mnuDocumentos"
+        Me.mnuSeparar.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuSepararPaginas, Me.mnuSepararAuto})
+        Me.mnuSellos.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuInsertarSello, Me.mnuSelloPredeterminado, Me.mnuGestionarSellos})
+        Me.mnuEscanear.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuEscanearNuevo, Me.mnuEscanearAnadir, Me.mnuOpcionesOCR, Me.mnuIdiomasOCR})
+        resources.ApplyResources(Me.mnuUnir, "mnuUnir")
+        Me.mnuUnir.Name = "mnuUnir"
+        resources.ApplyResources(Me.mnuSeparar, "mnuSeparar")
+        Me.mnuSeparar.Name = "mnuSeparar"
+        resources.ApplyResources(Me.mnuSepararPaginas, "mnuSepararPaginas")
+        Me.mnuSepararPaginas.Name = "mnuSepararPaginas"
+        resources.ApplyResources(Me.mnuSepararAuto, "mnuSepararAuto")
+        Me.mnuSepararAuto.Name = "mnuSepararAuto"
+        resources.ApplyResources(Me.mnuSellos, "mnuSellos")
+        Me.mnuSellos.Name = "mnuSellos"
+        resources.ApplyResources(Me.mnuInsertarSello, "mnuInsertarSello")
+        Me.mnuInsertarSello.Name = "mnuInsertarSello"
+        resources.ApplyResources(Me.mnuSelloPredeterminado, "mnuSelloPredeterminado")
+        Me.mnuSelloPredeterminado.Name = "mnuSelloPredeterminado"
+        resources.ApplyResources(Me.mnuGestionarSellos, "mnuGestionarSellos")
+        Me.mnuGestionarSellos.Name = "mnuGestionarSellos"
+        resources.ApplyResources(Me.mnuFirmar, "mnuFirmar")
+        Me.mnuFirmar.Name = "mnuFirmar"
+        resources.ApplyResources(Me.mnuEscanear, "mnuEscanear")
+        Me.mnuEscanear.Name = "mnuEscanear"
+        resources.ApplyResources(Me.mnuEscanearNuevo, "mnuEscanearNuevo")
+        Me.mnuEscanearNuevo.Name = "mnuEscanearNuevo"
+        resources.ApplyResources(Me.mnuEscanearAnadir, "mnuEscanearAnadir")
+        Me.mnuEscanearAnadir.Name = "mnuEscanearAnadir"
+        resources.ApplyResources(Me.mnuOpcionesOCR, "mnuOpcionesOCR")
+        Me.mnuOpcionesOCR.Name = "mnuOpcionesOCR"
+        resources.ApplyResources(Me.mnuIdiomasOCR, "mnuIdiomasOCR")
+        Me.mnuIdiomasOCR.Name = "mnuIdiomasOCR"
+        '
         'frmDocumentos
         '
         resources.ApplyResources(Me, "$this")
@@ -136,11 +189,13 @@ Partial Class frmDocumentos
         Me.Controls.Add(Me.oPanelPaginas)
         Me.Controls.Add(Me.pnlEstado)
         Me.Controls.Add(Me.pnlHerramientas)
+        Me.Controls.Add(Me.mnuDocumentos)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "frmDocumentos"
         Me.pnlHerramientas.ResumeLayout(False)
         Me.pnlEstado.ResumeLayout(False)
         Me.oPanelLoading.ResumeLayout(False)
+        Me.mnuDocumentos.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
@@ -160,4 +215,19 @@ Partial Class frmDocumentos
     Friend WithEvents pbMitaNo As LanbeDor.LTProgressBar
     Friend WithEvents opImg As OpenFileDialog
     Friend WithEvents sfdGuardar As SaveFileDialog
+    Friend WithEvents mnuDocumentos As MenuStrip
+    Friend WithEvents mnuUnir As ToolStripMenuItem
+    Friend WithEvents mnuSeparar As ToolStripMenuItem
+    Friend WithEvents mnuSepararPaginas As ToolStripMenuItem
+    Friend WithEvents mnuSepararAuto As ToolStripMenuItem
+    Friend WithEvents mnuSellos As ToolStripMenuItem
+    Friend WithEvents mnuInsertarSello As ToolStripMenuItem
+    Friend WithEvents mnuSelloPredeterminado As ToolStripMenuItem
+    Friend WithEvents mnuGestionarSellos As ToolStripMenuItem
+    Friend WithEvents mnuFirmar As ToolStripMenuItem
+    Friend WithEvents mnuEscanear As ToolStripMenuItem
+    Friend WithEvents mnuEscanearNuevo As ToolStripMenuItem
+    Friend WithEvents mnuEscanearAnadir As ToolStripMenuItem
+    Friend WithEvents mnuOpcionesOCR As ToolStripMenuItem
+    Friend WithEvents mnuIdiomasOCR As ToolStripMenuItem
 End Class

@@ -89,6 +89,7 @@ Public Class frmDocumentos
             PdfViewer1.Document = mclsPdfViewer.OpenDocument
             PdfViewer1.ViewMode = Patagames.Pdf.Net.Controls.WinForms.ViewModes.Vertical
             LoadPages(True, -1)
+            OpFirma.Visible = New clsSigner().SingCounter(pRutaFicheroTemporal) > 0
             pRutaFicheroPrincipal = cRuta
             opImg.FileName = cRuta
             lblFicheroEdicion.Text = IO.Path.GetFileName(cRuta)

@@ -103,7 +103,10 @@ Public Class EZTwain
     Public Shared Function TWAIN_Acquire(ByVal hwnd As IntPtr) As Integer
         If Not mAbierta OrElse mPaginas.Count = 0 Then Return 0
         Using img = Image.FromFile(mPaginas.Dequeue())
-            Return NuevoDib(New Bitmap(img))
+            ' A copy made by libgdiplus (Mono) has resolution 0; the page keeps the picture's.
+            Dim bmp As New Bitmap(img)
+            bmp.SetResolution(img.HorizontalResolution, img.VerticalResolution)
+            Return NuevoDib(bmp)
         End Using
     End Function
 
