@@ -268,7 +268,8 @@ Namespace NSOCRLib
             If oSvr Is Nothing OrElse oImg Is Nothing Then Return ERR_INVALID_OBJECT
             If Not oImg.Recognized Then Return ERR_OCR_NOT_DONE
             Dim oPage As New Bitmap(oImg.Image)
-            oPage.SetResolution(oImg.Image.HorizontalResolution, oImg.Image.VerticalResolution)
+            ' libgdiplus (Mono) reads some pictures with resolution 0; those count as 96 dpi.
+            If oImg.Image.HorizontalResolution > 0 Then oPage.SetResolution(oImg.Image.HorizontalResolution, oImg.Image.VerticalResolution) Else oPage.SetResolution(96, 96)
             oSvr.Pages.Add(oPage)
             Return 0
         End Function

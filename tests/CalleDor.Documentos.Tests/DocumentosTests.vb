@@ -231,12 +231,12 @@ Public Class DocumentosTests
     End Sub
 
     ''' <summary>
-    ''' Two pictures on the EZTwain stand-in's feeder (96 dpi: 200 pixels are 150 points), appended to the
-    ''' open document and then as a new one; the tab's OCR options and languages go to Config.dat. (The OCR
-    ''' route builds a multi-page TIFF through GDI+, which libgdiplus cannot do.)
+    ''' Pictures on the EZTwain stand-in's feeder (96 dpi: 200 pixels are 150 points), appended to the open
+    ''' document, then one as a new document through the OCR engine, with the OCR options and languages
+    ''' chosen from the tab (kept in Config.dat).
     ''' </summary>
     <Fact>
-    Public Sub EscanearAnadeAlDocumentoOCreaUnoNuevo()
+    Public Sub EscanearAnadeAlDocumentoOCreaUnoNuevoConOCR()
         Dim app = Conectada()
         app.pCredenciales.pOpEscaner = 1
         Dim cFuente = Directory.CreateDirectory(app.pRuta & "escaner").FullName
@@ -251,6 +251,7 @@ Public Class DocumentosTests
         Next
         Environment.SetEnvironmentVariable("EZTWAIN_SOURCE", cFuente)
         EZTwain.SetValidLicense("MitaNo.Exe", 0)
+        NSOCRLib.NSOCRClass.AcceptedLicenseKey = "LICENSE_KEY_PLACEHOLDER"
         Dim cPdf = Pdf(app.pRuta & "doc.pdf", 595)
         Using frm = AbreMain(app, cPdf)
             Dim doc = Documentos(frm)
@@ -272,8 +273,16 @@ Public Class DocumentosTests
             Assert.Contains("<GrayMode>Activo</GrayMode>", cConfig)
             Assert.Matches("<Value>1</Value>\s*<id>9</id>\s*<Nombre>French</Nombre>", cConfig)
 
-            Conducir(Sub() doc.mnuEscanearNuevo.PerformClick(), Sub(f, n) Clic(f, "bkScan"))
-            Assert.Equal({150, 150}, Anchos(doc.pRutaFicheroTemporal))
+            ' One page: the OCR route joins pages in a TIFF with GDI+ SaveAdd, which libgdiplus lacks; and GDI+
+            ' writes that TIFF under its literal name "Temp\ScanTiffTemp.tiff" (no MONO_IOMAP), so a link of
+            ' that name leads it into the Temp folder, where the engine reads it.
+            File.Delete(Path.Combine(cFuente, "pag2.png"))
+            Process.Start("ln", "-s Temp/ScanTiffTemp.tiff '" & app.pRuta & "Temp\ScanTiffTemp.tiff'").WaitForExit()
+            Conducir(Sub() doc.mnuEscanearNuevo.PerformClick(), Sub(f, n)
+                                                                    Ctl(f, "chkOCR").Checked = True
+                                                                    Clic(f, "bkScan")
+                                                                End Sub)
+            Assert.Equal({150}, Anchos(doc.pRutaFicheroTemporal))
             Assert.Equal("", doc.pRutaFicheroPrincipal)
             Assert.False(doc.m_bGuardado)
         End Using
