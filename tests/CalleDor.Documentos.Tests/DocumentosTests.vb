@@ -188,9 +188,10 @@ Public Class DocumentosTests
     Public Sub LaFirmaDigitalSeListaComoValidaConSuTitular()
         Dim app = Conectada()
         Dim oCert = InstalaCertificado(app.pRuta, "Firmante Documentos")
-        Dim tsa = ArrancaTSA()
+        Dim tsa As Process = Nothing
         Dim cInfo As String = Nothing
         Try
+            tsa = ArrancaTSA()
             Using frm = AbreMain(app, Pdf(app.pRuta & "doc.pdf", 595))
                 Dim doc = Documentos(frm)
                 Conducir(Sub() doc.mnuFirmar.PerformClick(),
@@ -223,7 +224,7 @@ Public Class DocumentosTests
                          End Sub)
             End Using
         Finally
-            If Not tsa.HasExited Then tsa.Kill()
+            If tsa IsNot Nothing AndAlso Not tsa.HasExited Then tsa.Kill()
             QuitaCertificado(oCert)
         End Try
         Assert.Contains(Resources.resTitleValida, cInfo)
