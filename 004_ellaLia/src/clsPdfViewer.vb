@@ -8,7 +8,7 @@ Public Class clsPdfViewer
     Public Property pRutaFicheroTemporal As String
 
     Friend Sub New(ByVal oApplication As Application, ByVal cRutaFichero As String)
-        pRutaFicheroTemporal = cRutaFichero
+        pRutaFicheroTemporal = clsUtils.CopyToTemp(oApplication, cRutaFichero)
     End Sub
 
     Public Function OpenDocument() As PdfDocument
