@@ -14,6 +14,13 @@ Public Class ServiceManager
     End Function
 End Class
 
+Friend Module Urls
+    ''' <summary>The code writes "file:///" followed by the path with forward slashes (so "file:////tmp/x" here), unescaped.</summary>
+    Friend Function RutaDeUrl(cUrl As String) As String
+        Return Path.GetFullPath(cUrl.Substring("file:///".Length))
+    End Function
+End Module
+
 Public Class PropertyValue
     Public Property Name As String
     Public Property Value As Object
@@ -21,7 +28,7 @@ End Class
 
 Public Class Desktop
     Public Function loadComponentFromURL(cUrl As String, cFrame As String, nFlags As Integer, aArgs As Object()) As Object
-        Dim cPath = New Uri(cUrl).LocalPath
+        Dim cPath = RutaDeUrl(cUrl)
         If Not File.Exists(cPath) Then Throw New COMException("Cannot load " & cUrl)
         Return New Component(cPath)
     End Function
@@ -51,7 +58,7 @@ Public Class Component
             Using oProcess = Process.Start(oInfo)
                 oProcess.WaitForExit()
             End Using
-            File.Copy(Directory.GetFiles(cOutDir, "*.pdf").Single(), New Uri(cUrl).LocalPath, True)
+            File.Copy(Directory.GetFiles(cOutDir, "*.pdf").Single(), RutaDeUrl(cUrl), True)
         Finally
             Directory.Delete(cOutDir, True)
         End Try

@@ -102,19 +102,24 @@ Public Class PantallasTests
         Dim cConfig = app.mApplication.Config.Ruta & "Config.xml"
         File.WriteAllBytes(cConfig, New Text.UTF8Encoding(True).GetBytes(app.pCredenciales.Serializer()))
         Dim cDoc = app.pRuta & "carta.docx"
-        File.WriteAllText(cDoc, "carta")
+        Using oWord = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(cDoc, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            oWord.AddMainDocumentPart().Document = New DocumentFormat.OpenXml.Wordprocessing.Document(New DocumentFormat.OpenXml.Wordprocessing.Body(New DocumentFormat.OpenXml.Wordprocessing.Paragraph(New DocumentFormat.OpenXml.Wordprocessing.Run(New DocumentFormat.OpenXml.Wordprocessing.Text("carta")))))
+        End Using
         Using frm = AbreMain(app)
             Dim Vistos = ConModales(Sub() Documentos(frm).AbrirDocumento(cDoc), Sub(f)
                                                                                    If TypeOf f IsNot CalleDor.frmAvisoWord Then f.Close() : Return
                                                                                    CType(f, CalleDor.frmAvisoWord).chkNoMostrar.Checked = True
                                                                                    Boton(f, "bkOK").PerformClick()
                                                                                End Sub)
-            Assert.IsType(Of CalleDor.frmAvisoWord)(Vistos(0))
-            Assert.Equal(Resources.resAvisoWord, CType(Vistos(1), CalleDor.frmError).txtError.Text)
+            ' The notice, then the document converted to PDF (LibreOffice through the UNO stand-in) in the tab.
+            Assert.IsType(Of CalleDor.frmAvisoWord)(Vistos.Single())
+            Assert.Equal(1, Documentos(frm).PdfViewer1.Document.Pages.Count)
             app.pCredenciales = ellaLia.clsCredenciales.Deserializer(File.ReadAllText(cConfig))
             Assert.True(app.pCredenciales.pAvisoWord)
+            ' A document that can't be converted (here: gone) goes to the error report, with no notice now.
+            File.Delete(cDoc)
             Vistos = ConModales(Sub() Documentos(frm).AbrirDocumento(cDoc), Sub(f) f.Close())
-            Assert.IsType(Of CalleDor.frmError)(Vistos.Single())
+            Assert.Equal(Resources.resAvisoWord, CType(Vistos.Single(), CalleDor.frmError).txtError.Text)
         End Using
     End Sub
 
