@@ -290,8 +290,8 @@ Namespace NSOCRLib
             Using oDoc As New PdfSharp.Pdf.PdfDocument(), oStream As New MemoryStream()
                 For Each oBmp In o.Pages
                     Dim oPage = oDoc.AddPage()
-                    oPage.Width = oBmp.Width * 72 / If(oBmp.HorizontalResolution > 0, oBmp.HorizontalResolution, 96)
-                    oPage.Height = oBmp.Height * 72 / If(oBmp.VerticalResolution > 0, oBmp.VerticalResolution, 96)
+                    oPage.Width = oBmp.Width * 72 / oBmp.HorizontalResolution
+                    oPage.Height = oBmp.Height * 72 / oBmp.VerticalResolution
                     If cLayer <> "0" Then
                         Dim oPng As New MemoryStream()
                         oBmp.Save(oPng, ImageFormat.Png)
