@@ -48,18 +48,7 @@ Public Class HttpRequest
     End Function
     Public Function StreamChunkFromFile(path As String, offset As String, numBytes As String) As Boolean
         Try
-            Using f = IO.File.OpenRead(path)
-                f.Seek(CLng(offset), IO.SeekOrigin.Begin)
-                Dim buf(CInt(numBytes) - 1) As Byte
-                Dim n = 0
-                While n < buf.Length
-                    Dim k = f.Read(buf, n, buf.Length - n)
-                    If k <= 0 Then Exit While
-                    n += k
-                End While
-                Array.Resize(buf, n)
-                Body = buf
-            End Using
+            Body = Stream.ReadChunk(path, CLng(offset), CInt(numBytes))
             Return True
         Catch ex As Exception
             LastErrorText = ex.Message

@@ -74,11 +74,24 @@ Public Class Stream
     Public Property NumReceived As Long
 
     Friend Function ReadSource() As Byte()
-        Dim all = IO.File.ReadAllBytes(SourceFile)
-        If SourceFilePartSize <= 0 Then Return all
-        Dim start = CLng(SourceFilePart) * SourceFilePartSize
-        If start >= all.Length Then Return {}
-        Return all.Skip(CInt(start)).Take(SourceFilePartSize).ToArray()
+        If SourceFilePartSize <= 0 Then Return IO.File.ReadAllBytes(SourceFile)
+        Return ReadChunk(SourceFile, CLng(SourceFilePart) * SourceFilePartSize, SourceFilePartSize)
+    End Function
+
+    ''' <summary>Up to count bytes of the file from offset (fewer near its end, none past it).</summary>
+    Friend Shared Function ReadChunk(path As String, offset As Long, count As Integer) As Byte()
+        Using f = IO.File.OpenRead(path)
+            f.Seek(offset, IO.SeekOrigin.Begin)
+            Dim buf(count - 1) As Byte
+            Dim n = 0
+            While n < buf.Length
+                Dim k = f.Read(buf, n, buf.Length - n)
+                If k <= 0 Then Exit While
+                n += k
+            End While
+            Array.Resize(buf, n)
+            Return buf
+        End Using
     End Function
 
     Friend Sub WriteSink(data As Byte())
