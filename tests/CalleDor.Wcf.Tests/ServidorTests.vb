@@ -50,7 +50,7 @@ Public Class ServidorTests
 
     <Fact>
     Public Sub InicializaNETEligeElServidorNET()
-        Dim app As New CalleDor.Application(True, NuevaRuta(False))
+        Dim app As New CalleDor.Application(True, NuevaRuta(""))
         Call New clsServidorLTPDF(app).InicializaNET(3, "LT000003", "Gil", "Eva", "en-GB")
         Assert.True(app.pNET)
         Assert.Equal("LT000003", ellaLia.clsCredenciales.Deserializer(File.ReadAllText(app.pRuta & "ConfigService.xml")).pLogin)
@@ -64,7 +64,7 @@ Public Class ServidorTests
     Public Sub CerrarSinGuardarAsociaElDocumentoAlExpediente()
         Dim app As New CalleDor.Application(True, NuevaRuta())
         app.pCredenciales = New ellaLia.clsCredenciales() With {.pIdCliente = 12, .pLogin = "LT000012", .pNombre = "Ana", .pApellidos = "Ruiz", .pIdioma = "es-ES"}
-        Dim cExpediente = NuevaRuta(False)
+        Dim cExpediente = NuevaRuta("")
         File.WriteAllText(cExpediente & "acta.pdf", "")
         app.pId = 7 : app.pSugerirRuta = cExpediente
         Dim bCerrada = False
@@ -112,7 +112,7 @@ Public Class ServidorTests
     ''' <summary>The host's PDF/A export: modal waits and answers "" (or the error), and the conversion is listed for polling.</summary>
     <Fact>
     Public Sub ExportarAPDF_AEscribePdfAYLaDejaEnLaLista()
-        Dim app As New CalleDor.Application(True, NuevaRuta(False))
+        Dim app As New CalleDor.Application(True, NuevaRuta(""))
         Dim oServidor As New clsServidorLTPDF(app)
         Assert.Equal(-1L, oServidor.LastDocument())
         Assert.Equal("", oServidor.ExportarAPDF_ACONOCR(NuevoPdf(app.pRuta & "doc.pdf", 3), app.pRuta & "pdfa.pdf", True))
