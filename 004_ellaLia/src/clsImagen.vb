@@ -49,7 +49,9 @@ Public Class clsImagen
     Public Sub New(ByVal cName As String, ByVal oBytes As Byte(), ByVal x As Integer, ByVal y As Integer)
         pName = cName
         pByteArray = oBytes
-        m_oSize = GetImage().Size
+        Using oImagen = GetImage()
+            m_oSize = oImagen.Size
+        End Using
         m_oPoint = New Point(x, y)
     End Sub
 
