@@ -727,7 +727,7 @@ Handles LTTextbox.KeyDown
         Try
             Dim args As EventArgs
             ''  Cuidado Con el Selection.  No contempla efecto espejo'
-            If CType(e.KeyCode = Keys.Delete, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric) Then
+            If CType(e.KeyCode = Keys.Delete, Boolean) And EsTipoNumerico() Then
                 ' Delete with the caret on the comma removes the comma and every decimal after it.
                 ' Example: "12,34" with the caret at 2 gives "12".
                 If Me.LTTextbox.Text.Contains(",") Then
@@ -738,7 +738,7 @@ Handles LTTextbox.KeyDown
                     End If
                 End If
             End If
-            If CType(e.KeyCode = Keys.Back, Boolean) And (mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric) Then
+            If CType(e.KeyCode = Keys.Back, Boolean) And EsTipoNumerico() Then
                 If CType(sender.selectionstart > 0, Boolean) = True Then
                     ' Backspace right after the comma removes the decimal digits that follow the
                     ' caret.
@@ -1025,7 +1025,7 @@ Handles LTTextbox.DoubleClick
                 If mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario Then
                     Dim datFecha As DateTime = DateTime.Parse(strDato)
                     strDato = datFecha.ToString(mFormato)
-                ElseIf mTipoDato = enumTipoDato.Numero Or mTipoDato = enumTipoDato.Moneda Or mTipoDato = enumTipoDato.Entero Or mTipoDato = enumTipoDato.TipoNumeric Then
+                ElseIf EsTipoNumerico() Then
                     ' A lone "-" is formatted as 0. Double.Parse uses the current culture's
                     ' separators.
                     strDato = Double.Parse(IIf(strDato = "-", 0, strDato)).ToString(mFormato)
@@ -1039,9 +1039,18 @@ Handles LTTextbox.DoubleClick
         blnNoChange = False
     End Sub
 
+    ' Numero, Moneda, Entero and TipoNumeric share the numeric editing and formatting rules.
+    Private Function EsTipoNumerico() As Boolean
+        Select Case mTipoDato
+            Case enumTipoDato.Numero, enumTipoDato.Moneda, enumTipoDato.Entero, enumTipoDato.TipoNumeric
+                Return True
+        End Select
+        Return False
+    End Function
+
     Private Sub QuitaFormato()
         ' Quitamos los separadores de miles
-        If TipoDato = enumTipoDato.Numero Or TipoDato = enumTipoDato.Moneda Or TipoDato = enumTipoDato.Entero Or TipoDato = enumTipoDato.TipoNumeric Then
+        If EsTipoNumerico() Then
             LTTextbox.Text = LTTextbox.Text.Replace(".", "")
         End If
     End Sub
