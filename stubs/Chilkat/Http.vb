@@ -165,7 +165,7 @@ Public Class Http
     End Function
     Public Function S3_UploadString(content As String, charset As String, contentType As String, bucket As String, key As String) As Boolean
         Dim enc = If(String.IsNullOrEmpty(charset), Encoding.UTF8, Encoding.GetEncoding(charset))
-        Dim r = S3("PUT", bucket, key, enc.GetBytes(content), contentType)
+        S3("PUT", bucket, key, enc.GetBytes(content), contentType)
         Return LastMethodSuccess
     End Function
     Public Function S3_DeleteObject(bucket As String, key As String) As Boolean
