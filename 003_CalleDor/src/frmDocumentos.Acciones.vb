@@ -54,10 +54,7 @@ Partial Class frmDocumentos
     Private Sub AbrirEdicion(ByVal cTemp As String, ByVal bNuevo As Boolean)
         Dim cPrincipal As String = If(bNuevo, "", pRutaFicheroPrincipal)
         AbrirDocumento(cTemp)
-        pRutaFicheroPrincipal = cPrincipal
-        opImg.FileName = cPrincipal
-        lblFicheroEdicion.Text = IO.Path.GetFileName(cPrincipal)
-        m_bGuardado = False
+        FicheroPrincipal(cPrincipal, False)
     End Sub
 
     ''' <summary>The list order is the join order; the result is a new document.</summary>

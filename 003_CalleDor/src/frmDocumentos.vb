@@ -90,10 +90,7 @@ Public Class frmDocumentos
             PdfViewer1.ViewMode = Patagames.Pdf.Net.Controls.WinForms.ViewModes.Vertical
             LoadPages(True, -1)
             OpFirma.Visible = New clsSigner().SingCounter(pRutaFicheroTemporal) > 0
-            pRutaFicheroPrincipal = cRuta
-            opImg.FileName = cRuta
-            lblFicheroEdicion.Text = IO.Path.GetFileName(cRuta)
-            m_bGuardado = True
+            FicheroPrincipal(cRuta, True)
         Catch ex As Exception
             InformarError(ex)
         Finally
@@ -157,13 +154,18 @@ Public Class frmDocumentos
         Ocupado(My.Resources.resTitleGuardar)
         Try
             m_oclsSolroLiaSharp.SaveFile(pRutaFicheroTemporal, cRuta, mQuality, pCredenciales.pNombre & " " & pCredenciales.pApellidos, mTypePDF)
-            pRutaFicheroPrincipal = cRuta
-            opImg.FileName = cRuta
-            lblFicheroEdicion.Text = IO.Path.GetFileName(cRuta)
-            m_bGuardado = True
+            FicheroPrincipal(cRuta, True)
         Finally
             Libre()
         End Try
+    End Sub
+
+    ''' <summary>cRuta ("" for none) becomes the document's file: named in the tab, offered by the open dialog.</summary>
+    Private Sub FicheroPrincipal(ByVal cRuta As String, ByVal bGuardado As Boolean)
+        pRutaFicheroPrincipal = cRuta
+        opImg.FileName = cRuta
+        lblFicheroEdicion.Text = IO.Path.GetFileName(cRuta)
+        m_bGuardado = bGuardado
     End Sub
 
     ''' <summary>
