@@ -135,13 +135,7 @@ Friend Module Conductor
     ''' key container named after Mono's hash of the certificate. Returns the certificate.
     ''' </summary>
     Public Function InstalaCertificado(cDir As String, cCN As String) As X509Certificate2
-        Using p = Process.Start(New ProcessStartInfo("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout k.pem -out c.pem -days 2 -subj ""/CN=" & cCN & """") With {.WorkingDirectory = cDir, .UseShellExecute = False, .RedirectStandardError = True})
-            p.StandardError.ReadToEnd()
-            p.WaitForExit()
-        End Using
-        Using p = Process.Start(New ProcessStartInfo("openssl", "pkcs12 -export -in c.pem -inkey k.pem -out c.pfx -passout pass:x -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1") With {.WorkingDirectory = cDir, .UseShellExecute = False})
-            p.WaitForExit()
-        End Using
+        NuevoCertificado(cDir, cCN, "x")
         Dim oCert As New X509Certificate2(Path.Combine(cDir, "c.pfx"), "x", X509KeyStorageFlags.Exportable)
         Using rsa As New RSACryptoServiceProvider(Contenedor(oCert))
             rsa.ImportParameters(CType(oCert.PrivateKey, RSA).ExportParameters(True))

@@ -175,10 +175,6 @@ Public Class PantallasTests
         Return f.Controls.Find(cNombre, True).Single()
     End Function
 
-    Private Shared Sub Pulsa(l As LinkLabel)
-        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l, {New LinkLabelLinkClickedEventArgs(l.Links(0))})
-    End Sub
-
     Private Shared Sub Espera(Hecho As Func(Of Boolean), nMs As Integer)
         Dim t = Stopwatch.StartNew()
         Do Until Hecho() OrElse t.ElapsedMilliseconds > nMs
@@ -227,12 +223,7 @@ Public Class PantallasTests
     Private Shared Function Certificado() As String
         Dim cDir = Path.Combine(Path.GetTempPath(), "Pantallas_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(cDir)
-        For Each cArgs In {"req -x509 -newkey rsa:2048 -nodes -keyout k.pem -out c.pem -days 2 -subj /CN=pdf.example", "pkcs12 -export -in c.pem -inkey k.pem -out c.pfx -passout pass: -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1"}
-            Using p = Process.Start(New ProcessStartInfo("openssl", cArgs) With {.WorkingDirectory = cDir, .UseShellExecute = False, .RedirectStandardError = True})
-                p.StandardError.ReadToEnd()
-                p.WaitForExit()
-            End Using
-        Next
+        NuevoCertificado(cDir, "pdf.example")
         Return Path.Combine(cDir, "c.pfx")
     End Function
 End Class
