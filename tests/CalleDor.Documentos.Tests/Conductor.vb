@@ -165,7 +165,7 @@ Friend Module Conductor
 
     ''' <summary>The RFC 3161 stand-in of stubs/TimeStamp on port 80, where tsa.izenpe.com points (/etc/hosts).</summary>
     Public Function ArrancaTSA() As Process
-        If Not File.ReadAllText("/etc/hosts").Contains(" tsa.izenpe.com") Then File.AppendAllText("/etc/hosts", "127.0.0.1 tsa.izenpe.com" & vbLf)
+        ApuntaAqui("127.0.0.1", "tsa.izenpe.com")
         For i = 1 To 60
             Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "TimeStamp.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             Dim cLinea = p.StandardOutput.ReadLine()

@@ -199,13 +199,6 @@ Public Class PantallasTests
         Return Registry.LocalMachine
     End Function
 
-    Private Shared Sub ApuntaAqui(cIp As String, ParamArray Nombres As String())
-        Dim Conocidos = File.ReadAllLines("/etc/hosts").SelectMany(Function(l) l.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries).Skip(1))
-        For Each cNombre In Nombres.Except(Conocidos)
-            File.AppendAllText("/etc/hosts", cIp & " " & cNombre & vbLf)
-        Next
-    End Sub
-
     ''' <summary>Starts a stand-in of stubs/ and waits until it listens, trying again while its port is taken.</summary>
     Private Shared Function Arranca(cExe As String, cArgs As String, Salida As ConcurrentQueue(Of String)) As Process
         For i = 1 To 20

@@ -73,6 +73,14 @@ Friend Module Entorno
         Return cFile
     End Function
 
+    ''' <summary>Lines in /etc/hosts pointing each of Nombres that no line names yet at cIp.</summary>
+    Public Sub ApuntaAqui(cIp As String, ParamArray Nombres As String())
+        Dim Conocidos = File.ReadAllLines("/etc/hosts").SelectMany(Function(l) l.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries).Skip(1))
+        For Each cNombre In Nombres.Except(Conocidos)
+            File.AppendAllText("/etc/hosts", cIp & " " & cNombre & vbLf)
+        Next
+    End Sub
+
     Public Rechazos As New List(Of Exception)
 
     ''' <summary>
