@@ -360,7 +360,7 @@ Partial Public Class LTCombinacion
         ' If no Text holds the tag, the Catch skips the insert, but the import part has already
         ' been added to the package.
         Try
-            objetoReemplazar.Parent.InsertAfterSelf(chunk1)
+            objetoReemplazar.Parent.Parent.InsertAfterSelf(chunk1)
             objetoReemplazar.Remove()
         Catch ex As Exception
 

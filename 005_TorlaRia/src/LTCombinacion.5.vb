@@ -8,8 +8,8 @@ Imports DocumentFormat.OpenXml
 Partial Public Class LTCombinacion
 #Region "Unir ficheros juntos"
     ''' <summary>
-    ''' Inserts streamOrigen into streamDestino as an AltChunk, replacing the run text holding
-    ''' cEtiqueta or, with no marker, after the document's last child. Both streams must hold .docx
+    ''' Inserts streamOrigen into streamDestino as an AltChunk, after the paragraph whose text held
+    ''' cEtiqueta (that text removed) or, with no marker, at the end of the body. Both streams must hold .docx
     ''' packages; streamDestino is returned after Close has written the package into it.
     ''' </summary>
     Public Shared Function UnirFicheros(streamOrigen As MemoryStream, streamDestino As MemoryStream, Optional ByVal ficheroDestino As String = "", Optional ByVal cEtiqueta As String = "") As MemoryStream
@@ -36,7 +36,7 @@ Partial Public Class LTCombinacion
                 End Try
             Next
         Else
-            oPunto = Documento.MainDocumentPart.Document.Last
+            oPunto = Documento.MainDocumentPart.Document.Body
         End If
         ' Creamos la parte del documento que servirá de soporte al Documento Origen
         Dim oAltformatImportPart As DocumentFormat.OpenXml.Packaging.AlternativeFormatImportPart
@@ -51,12 +51,14 @@ Partial Public Class LTCombinacion
         ' Agregamos el nuevo altchunk al final del anterior
         Try
             If cEtiqueta <> "" Then
-                ' The chunk goes after the Run containing the marker; only that Text is removed,
-                ' so other text in the run stays.
-                oPunto.Parent.InsertAfterSelf(oAltChunk)
+                ' The chunk goes after the paragraph containing the marker; only that Text is
+                ' removed, so other text in the paragraph stays.
+                oPunto.Parent.Parent.InsertAfterSelf(oAltChunk)
                 oPunto.Remove()
+            ElseIf TypeOf oPunto.LastChild Is SectionProperties Then
+                oPunto.LastChild.InsertBeforeSelf(oAltChunk)
             Else
-                oPunto.InsertAfterSelf(oAltChunk)
+                oPunto.AppendChild(oAltChunk)
             End If
         Catch ex As Exception
         End Try

@@ -294,6 +294,7 @@ Final:
         fs.Read(byteDoc, 0, byteDoc.Length)
         fs.Close()
         RepairDocx(byteDoc, bRemoveComments, bRemoveContentControls, bRemoveEndAndFootNotes, bRemoveFieldCodes, bRemoveLastRenderedPageBreak, bRemovePermissions, bRemoveProof, bRemoveRsidInfo, bRemoveSmartTags, bRemoveSoftHyphens, bReplaceTabsWithSpaces, bRemoveBookmark, bRemoveGoBackBookmark, bRemoveWebHiddien)
+        File.WriteAllBytes(ruta, byteDoc)
     End Sub
 
     Public Shared Sub RepairDocx(ByRef byteDoc As Byte(), Optional bRemoveComments As Boolean = True, Optional bRemoveContentControls As Boolean = True, Optional bRemoveEndAndFootNotes As Boolean = True, Optional bRemoveFieldCodes As Boolean = False, Optional bRemoveLastRenderedPageBreak As Boolean = True, Optional bRemovePermissions As Boolean = True, Optional bRemoveProof As Boolean = True, Optional bRemoveRsidInfo As Boolean = True, Optional bRemoveSmartTags As Boolean = True, Optional bRemoveSoftHyphens As Boolean = True, Optional bReplaceTabsWithSpaces As Boolean = True, Optional bRemoveBookmark As Boolean = False, Optional bRemoveGoBackBookmark As Boolean = False, Optional bRemoveWebHiddien As Boolean = False)

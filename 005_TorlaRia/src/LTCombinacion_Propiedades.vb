@@ -279,15 +279,15 @@ Partial Public Class LTCombinacion
                         End If
                     Case LTDocCombinacion.enumTiposDocumento.Doc
                         ' Each row gets a new Word document created from the template file, so
-                        ' the template itself is not changed. It is closed only after all rows
-                        ' are done.
+                        ' the template itself is not changed. Dispose closes it with the
+                        ' merged documents.
                         l_DocCombinado = combinaDoc(itmDocCombinacion.Plantilla.Application.Documents.Add(itmDocCombinacion.Plantilla.Path & "\" & itmDocCombinacion.Plantilla.Name), Registro)
                     Case LTDocCombinacion.enumTiposDocumento.OpenXML
 
                         Try
-                            If Documentos(IdDocumento).TipoDocumento = LTDocCombinacion.enumTiposDocumento.OpenXML Then
+                            If Documentos(IdDocumento).TipoDocumento = LTDocCombinacion.enumTiposDocumento.OpenXML AndAlso TypeOf MembreteDoc Is String Then
                                 ' The letterhead path in MembreteDoc is replaced by an
-                                ' in-memory copy of the file. If reading fails, MembreteDoc
+                                ' in-memory copy of the file, which the later rows reuse. If reading fails, MembreteDoc
                                 ' becomes Nothing and combinaOpenXML is left to report the
                                 ' problem.
                                 Dim l_data() As Byte = System.IO.File.ReadAllBytes(MembreteDoc)
@@ -354,9 +354,6 @@ Partial Public Class LTCombinacion
             Next
 
 
-            If itmDocCombinacion.TipoDocumento = LTDocCombinacion.enumTiposDocumento.Doc Then
-                itmDocCombinacion.Plantilla.close()
-            End If
         Next
         ' Resetting to -1 marks that no merge is running. The read-only properties report -1
         ' outside Combinar.

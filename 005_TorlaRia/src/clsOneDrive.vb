@@ -379,7 +379,7 @@ Public Class clsOneDrive
                     .Item("FECHA_MODIFICACION") = jsonResponse.StringOf("value[i].fileSystemInfo.lastModifiedDateTime")
                     .Item("TAMAÑO") = jsonResponse.IntOf("value[i].size")
                     If jsonResponse.HasMember("value[i].file") Then
-                        .Item("EXTENSION") = jsonResponse.StringOf("value[i].mimeType")
+                        .Item("EXTENSION") = jsonResponse.StringOf("value[i].file.mimeType")
                     End If
 
                 End With

@@ -8,6 +8,16 @@ Module Docx
         Return ms
     End Function
 
+    ''' <summary>Gives the document a default header holding the paragraph.</summary>
+    Public Function ConCabecera(doc As MemoryStream, cabecera As W.Paragraph) As MemoryStream
+        Using d As WordprocessingDocument = WordprocessingDocument.Open(doc, True)
+            Dim h = d.MainDocumentPart.AddNewPart(Of HeaderPart)()
+            h.Header = New W.Header(cabecera)
+            d.MainDocumentPart.Document.Body.Append(New W.SectionProperties(New W.HeaderReference() With {.Type = W.HeaderFooterValues.Default, .Id = d.MainDocumentPart.GetIdOfPart(h)}))
+        End Using
+        Return doc
+    End Function
+
     Public Function Parrafo(texto As String) As W.Paragraph
         Return New W.Paragraph(New W.Run(New W.Text(texto) With {.Space = DocumentFormat.OpenXml.SpaceProcessingModeValues.Preserve}))
     End Function

@@ -5,8 +5,8 @@ Public Class LTCombinacionTests
 
     ' Two rows: a normal field, IBAN and CCC formats, an empty field, a field missing from the
     ' set and an iterative block over two lines.
-    Private Function Combinacion(doc As LTDocCombinacion) As LTCombinacion
-        Dim oComb As New LTCombinacion(LTCombinacion.EnumTipoServidor.SQLServer, "")
+    Private Function Combinacion(doc As LTDocCombinacion, Optional membrete As String = "") As LTCombinacion
+        Dim oComb As New LTCombinacion(LTCombinacion.EnumTipoServidor.SQLServer, "") With {.MembreteDoc = membrete}
         Dim dt As New DataTable()
         dt.Columns.Add("NOMBRE") : dt.Columns.Add("IBAN") : dt.Columns.Add("CCC") : dt.Columns.Add("VACIO")
         dt.Rows.Add("Ana & Cía", "es9121000418450200051332", "21000418450200051332", "")
@@ -44,16 +44,27 @@ Public Class LTCombinacionTests
         Assert.Equal({"Ana & Cía" & vbNewLine & "Luis"}, doc.DocCombinados)
     End Sub
 
-    Private Function PlantillaDocx() As MemoryStream
-        Dim campo As New W.Paragraph(New W.SimpleField(New W.Run(New W.Text("«NOMBRE»"))) With {.Instruction = " MERGEFIELD NOMBRE "})
-        Return Docx.Crear(campo, Docx.Parrafo(PLANTILLA.Substring("«NOMBRE»;".Length)))
+    Private Function Campo(nombre As String) As W.Paragraph
+        Return New W.Paragraph(New W.SimpleField(New W.Run(New W.Text("«" & nombre & "»"))) With {.Instruction = " MERGEFIELD " & nombre & " "})
     End Function
 
+    Private Function PlantillaDocx() As MemoryStream
+        Return Docx.ConCabecera(Docx.Crear(Campo("NOMBRE"), Docx.Parrafo(PLANTILLA.Substring("«NOMBRE»;".Length))), Campo("Membrete_Todas_Pag"))
+    End Function
+
+    ''' <summary>Every record's header gets the letterhead document's header.</summary>
     <Fact>
     Public Sub CombinaOpenXmlUnDocxPorRegistro()
+        Dim membrete As String = Path.GetTempFileName()
+        File.WriteAllBytes(membrete, Docx.ConCabecera(Docx.Crear(Docx.Parrafo("carta")), Docx.Parrafo("MEMBRETE")).ToArray())
         Dim doc As New LTDocCombinacion(LTDocCombinacion.enumTiposDocumento.OpenXML, PlantillaDocx()) With {.MostrarErroresEnDocumento = True}
-        Combinacion(doc)
+        Combinacion(doc, membrete)
         Assert.Equal(2, doc.DocCombinados.Count)
+        For Each ms As Stream In doc.DocCombinados
+            Using d = WordprocessingDocument.Open(ms, False)
+                Assert.Equal("MEMBRETE", d.MainDocumentPart.HeaderParts.Single.Header.InnerText)
+            End Using
+        Next
         Dim partes = Docx.Texto(doc.DocCombinados(0)).Split("|"c)
         Assert.StartsWith("NOEXISTE (ERR: ", partes(0))
         Assert.Equal("Ana & Cía", partes(1))
@@ -81,23 +92,26 @@ Public Class LTCombinacionTests
         File.WriteAllBytes(ruta, Docx.Crear(Docx.Parrafo("Sr. «NOMBRE», «IBAN»")).ToArray())
         Dim app As Object = CreateObject("Word.Application")
         Dim doc As New LTDocCombinacion(LTDocCombinacion.enumTiposDocumento.Doc, app.Documents.Open(ruta))
-        Combinacion(doc)
+        Dim oComb = Combinacion(doc)
         Assert.Equal("Sr. Luis, ES79 2100 0813 6101 2345 6789" & vbCr, doc.DocCombinados(1).Content.Text)
+        oComb.Dispose()
+        Assert.Null(doc.Plantilla)
     End Sub
 
+    ''' <summary>LibreOffice, converting the joined file to text, shows the attached document where the tag was, or at the end.</summary>
     <Fact>
     Public Sub UnirFicherosInsertaElOrigenEnLaEtiqueta()
-        Dim origen As String = Path.GetTempFileName(), destino As String = Path.GetTempFileName()
+        Dim origen As String = Path.GetTempFileName(), destino As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".docx")
+        Dim Texto = Function(docx As String) As String
+                        Process.Start("libreoffice", "--headless --convert-to txt:Text --outdir " & Path.GetTempPath() & " " & docx).WaitForExit()
+                        Return File.ReadAllText(Path.ChangeExtension(docx, "txt")).Replace(vbCrLf, "|").Replace(vbLf, "|").Trim("|"c, ChrW(&HFEFF))
+                    End Function
         File.WriteAllBytes(origen, Docx.Crear(Docx.Parrafo("anexo")).ToArray())
-        File.WriteAllBytes(destino, Docx.Crear(Docx.Parrafo("inicio"), Docx.Parrafo("##ANEXO##")).ToArray())
+        File.WriteAllBytes(destino, Docx.Crear(Docx.Parrafo("inicio"), Docx.Parrafo("##ANEXO##"), Docx.Parrafo("fin")).ToArray())
         LTCombinacion.UnirFicheros(origen, destino, "##ANEXO##")
-        Using d = WordprocessingDocument.Open(destino, False)
-            ' The chunk lands inside the marker's paragraph, where the SDK reads it back as an unknown element.
-            Dim chunk = d.MainDocumentPart.Document.Descendants().Single(Function(e) e.LocalName = "altChunk")
-            Dim parte = d.MainDocumentPart.GetPartById(chunk.GetAttribute("id", "http://schemas.openxmlformats.org/officeDocument/2006/relationships").Value)
-            Assert.Equal("anexo", Docx.Texto(parte.GetStream()))
-            Assert.DoesNotContain("##ANEXO##", d.MainDocumentPart.Document.InnerText)
-        End Using
+        Assert.Equal("inicio||anexo|fin", Texto(destino))
+        File.WriteAllBytes(destino, LTCombinacion.UnirFicheros(New MemoryStream(File.ReadAllBytes(origen)), Docx.Crear(Docx.Parrafo("inicio"))).ToArray())
+        Assert.Equal("inicio|anexo", Texto(destino))
     End Sub
 
     <Fact>
@@ -119,9 +133,10 @@ Public Class LTCombinacionTests
     Public Sub RepairDocxQuitaLaMarcaIndicada()
         Dim p As New W.Paragraph(New W.ProofError() With {.Type = W.ProofingErrorValues.SpellStart}, New W.Run(New W.LastRenderedPageBreak(), New W.Text("texto")),
                                  New W.BookmarkStart() With {.Name = "_GoBack", .Id = "0"}, New W.BookmarkEnd() With {.Id = "0"}) With {.RsidParagraphAddition = "00AB12CD"}
-        Dim bytes As Byte() = Docx.Crear(p).ToArray()
-        LTCombinacion.RepairDocx(bytes)
-        Using d = WordprocessingDocument.Open(New MemoryStream(bytes), False)
+        Dim ruta As String = Path.GetTempFileName()
+        File.WriteAllBytes(ruta, Docx.Crear(p).ToArray())
+        LTCombinacion.RepairDocx(ruta)
+        Using d = WordprocessingDocument.Open(ruta, False)
             Dim cuerpo = d.MainDocumentPart.Document.Body
             Assert.Empty(cuerpo.Descendants(Of W.ProofError))
             Assert.Empty(cuerpo.Descendants(Of W.LastRenderedPageBreak))
