@@ -248,11 +248,11 @@ Public Class LTDataGridView
                     mPaginaActual = iPagSelect
                     If mPaginaActual = 1 Then
                         ' Page 1 is requested from 0 with a full page. Later pages start one past
-                        ' the end of the previous page and ask for one row fewer: page 3 at 15 per
-                        ' page requests SelectPagina(31, 14).
+                        ' the end of the previous page with a full page too: page 3 at 15 per
+                        ' page requests SelectPagina(31, 15).
                         LTDataGrid.DataSource = LTDataSource.SelectPagina((mPaginaActual - 1) * mRegistrosPorPagina, mRegistrosPorPagina).Tables(0)
                     Else
-                        LTDataGrid.DataSource = LTDataSource.SelectPagina(((mPaginaActual - 1) * mRegistrosPorPagina) + 1, mRegistrosPorPagina - 1).Tables(0)
+                        LTDataGrid.DataSource = LTDataSource.SelectPagina(((mPaginaActual - 1) * mRegistrosPorPagina) + 1, mRegistrosPorPagina).Tables(0)
                     End If
                     ' Raised only when a different page has been bound.
                     RaiseEvent CambioPagina()
