@@ -65,7 +65,7 @@ Public Class clsUtils
         cOut = cOut.Replace("Í", "I")
         cOut = cOut.Replace("Ó", "O")
         cOut = cOut.Replace("Ú", "U")
-        Return cConvertUTF8
+        Return cOut
     End Function
 
     Public Shared Function GetSize(nWidthMax As Integer, nHeigthMax As Integer, oBitmap As System.Drawing.Bitmap) As System.Drawing.Size

@@ -45,16 +45,17 @@ Public Class ProgramaTests
         End Using
     End Sub
 
-    ''' <summary>Program.Main hands the command line's PDF to pOpenDoc before the form loads.</summary>
+    ''' <summary>Program.Main hands the command line's PDF to pOpenDoc before the form loads; the working copy's name has no accents.</summary>
     <Fact>
     Public Sub ElPdfDeLaLineaDeOrdenesSeVeConSusMiniaturas()
         Dim app = Conectada()
-        Using frm = AbreMain(app, NuevoPdf(app.pRuta & "doc.pdf", 3))
+        Using frm = AbreMain(app, NuevoPdf(app.pRuta & "Acta reunión.pdf", 3))
             Dim doc = Documentos(frm)
             Assert.Same(frm.tbControl.TabPages(1), frm.tbControl.SelectedTab)
             Assert.Equal(3, doc.PdfViewer1.Document.Pages.Count)
             Assert.Equal({1, 2, 3}, doc.oPanelPaginas.Controls.Cast(Of CalleDor.UCPageThumb).Select(Function(t) t.Page))
-            Assert.Equal("doc.pdf", doc.lblFicheroEdicion.Text)
+            Assert.Equal("Acta reunión.pdf", doc.lblFicheroEdicion.Text)
+            Assert.Matches("Acta reunion\d{5}\.pdf$", doc.pRutaFicheroTemporal)
             Assert.True(doc.m_bGuardado)
         End Using
     End Sub
