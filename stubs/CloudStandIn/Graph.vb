@@ -37,7 +37,7 @@ Friend Module Graph
             {"createdDateTime", Iso(info.CreationTime)}, {"lastModifiedDateTime", Iso(info.LastWriteTime)},
             {"fileSystemInfo", New JObject From {{"createdDateTime", Iso(info.CreationTime)}, {"lastModifiedDateTime", Iso(info.LastWriteTime)}}}}
         If rel <> "" Then j("parentReference") = New JObject From {{"driveId", "standin"}, {"driveType", "personal"}, {"id", IdOf(parent)}, {"path", "/drive/root:" & If(parent = "", "", "/" & parent)}}
-        If isDir Then j("folder") = New JObject From {{"childCount", Directory.GetFileSystemEntries(f).Length}} Else j("file") = New JObject From {{"mimeType", "application/octet-stream"}}
+        If isDir Then j("folder") = New JObject From {{"childCount", Directory.GetFileSystemEntries(f).Length}} Else j("file") = New JObject From {{"mimeType", System.Web.MimeMapping.GetMimeMapping(f)}}
         Return j
     End Function
 
