@@ -10,10 +10,10 @@ Public Class DocumentosTests
         Return c.R > 200 AndAlso c.G < 60 AndAlso c.B < 60
     End Function
 
-    ''' <summary>frmDesignSello's preview is 400x500 for an upright page; the stamp is left at (40,50) in it.</summary>
-    Private Shared Sub Coloca(f As Form)
+    ''' <summary>frmDesignSello's preview is 400x500 for an upright page; the stamp is left at (40,pY) in it.</summary>
+    Private Shared Sub Coloca(f As Form, Optional pY As Integer = 50)
         Dim d = CType(f, frmDesignSello)
-        d.pX = 40 : d.pY = 50
+        d.pX = 40 : d.pY = pY
         Clic(d, "bkOK")
     End Sub
 
@@ -134,6 +134,20 @@ Public Class DocumentosTests
             Assert.True(Rojo(b.GetPixel(60 + oTamano.Width \ 2, 84 + 20)))
             Assert.Equal(Color.White.ToArgb, b.GetPixel(55, 84 + 20).ToArgb)
             Assert.Equal(Color.White.ToArgb, b.GetPixel(60 + oTamano.Width + 3, 84 + 20).ToArgb)
+
+            ' A shipped template lists its picture and text, previews the text and stamps it in red at (60,421).
+            Dim cObjetos As String = Nothing
+            Conducir(Sub() doc.mnuInsertarSello.PerformClick(),
+                     Sub(f, n)
+                         If TypeOf f Is frmDesignSello Then Coloca(f, 250) : Return
+                         Dim s = CType(f, frmSello)
+                         s.cbMisSellos.SelectedItem = "Aceptado (rojo)"
+                         cObjetos = s.lbObjetos.Items.Count & "|" & String.Join("|", s.oPicContenedor.Controls.OfType(Of Label).Select(Function(l) l.Text))
+                         Clic(s, "bkOK")
+                     End Sub)
+            Assert.Equal("2|ACEPTADO", cObjetos)
+            b = Pagina(doc.pRutaFicheroTemporal, 0)
+            Assert.True(Enumerable.Range(80, 180).Any(Function(x) Enumerable.Range(441, 30).Any(Function(y) Rojo(b.GetPixel(x, y)))))
         End Using
     End Sub
 
