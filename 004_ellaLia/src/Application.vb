@@ -5,10 +5,12 @@ Public Class Application
     Public Property Config As clsConfig
 
     ''' <summary>
-    ''' cRuta ends in "\"; clsConfig creates its folders and templates there.
+    ''' cRuta ends in "\"; clsConfig creates its folders and templates there. The OCR options saved
+    ''' in Config.dat are read back; without the file (the first start) the defaults stay.
     ''' </summary>
     Public Sub New(ByVal cRuta As String, ByVal bWcfServer As Boolean)
         Config = New clsConfig(cRuta, bWcfServer)
+        If IO.File.Exists(cRuta & "Config.dat") Then Config.CargaPropiedadesOCR()
     End Sub
 
     Public Function newUpdates() As clsUpdates

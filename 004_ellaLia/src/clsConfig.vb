@@ -510,8 +510,11 @@ Public Class clsConfig
             ' XmlSerializer builds the result with the parameterless New, so the file contents do
             ' no folder setup. The Object result is converted implicitly.
             cfg = cfgSerial.Deserialize(sw)
-            ' Inversion and FastMode are not copied, so they keep their current values. pLanguages
-            ' and the path properties are not copied either.
+            ' The path properties are not copied, so they keep their current values.
+            m_eInversion = cfg.Inversion
+            m_eFastMode = cfg.FastMode
+            ' A file saved before the OCR engine listed the languages holds none, and the current list stays.
+            If cfg.pLanguages.Count > 0 Then aLanguages = cfg.pLanguages
             m_eFindBarcodes = cfg.FindBarcodes
             m_eDetectInversion = cfg.DetectInversion
             m_eSkewAngle = cfg.SkewAngle

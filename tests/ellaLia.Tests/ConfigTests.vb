@@ -33,15 +33,20 @@ Public Class ConfigTests
         Dim oApp = NewApp(cDir)
         oApp.Config.FindBarcodes = clsConfig.eValues.Desactivado
         oApp.Config.GrayMode = clsConfig.eValues.Activo
+        oApp.Config.FastMode = clsConfig.eValues.Activo
         oApp.Config.PdfDPI = "150"
         oApp.Config.EnabledChars = "0123456789"
+        oApp.Config.InitLang()
+        CType(oApp.Config.pLanguages(1), miItem).Value = "1"
         oApp.Config.GuardaPropiedadesOCR()
 
+        ' A new start reads Config.dat back.
         Dim oOther As New Application(cDir & "\", False)
-        oOther.Config.CargaPropiedadesOCR()
 
         Assert.Equal(clsConfig.eValues.Desactivado, oOther.Config.FindBarcodes)
         Assert.Equal(clsConfig.eValues.Activo, oOther.Config.GrayMode)
+        Assert.Equal(clsConfig.eValues.Activo, oOther.Config.FastMode)
+        Assert.Equal({"Catalan", "English", "Spanish"}, oOther.Config.pLanguages.Cast(Of miItem).Where(Function(l) l.Value = "1").Select(Function(l) l.Nombre))
         Assert.Equal("150", oOther.Config.PdfDPI)
         Assert.Equal("0123456789", oOther.Config.EnabledChars)
     End Sub
