@@ -601,7 +601,7 @@ Handles LTTextbox.KeyPress
                         ' a "-" is present. Example: Caracteres = 5 allows "-12345".
                         Enteros = mCaracteres
                         If mNegativos And sender.text.ToString.Contains("-") Then Enteros = Enteros + 1
-                        If EnteroDecimal(0).ToString.Length = Enteros And TextBoxSelectionLength = 0 Then
+                        If mCaracteres > 0 And EnteroDecimal(0).ToString.Length = Enteros And TextBoxSelectionLength = 0 Then
                             e.KeyChar = ""
                             Exit Sub
                         End If
@@ -731,7 +731,7 @@ Handles LTTextbox.KeyDown
                 ' Delete with the caret on the comma removes the comma and every decimal after it.
                 ' Example: "12,34" with the caret at 2 gives "12".
                 If Me.LTTextbox.Text.Contains(",") Then
-                    If CType(Me.LTTextbox.Text.Chars(sender.SelectionStart) = ",", Boolean) = True Then
+                    If sender.SelectionStart < Me.LTTextbox.TextLength AndAlso CType(Me.LTTextbox.Text.Chars(sender.SelectionStart) = ",", Boolean) = True Then
                         Me.LTTextbox.Text = Me.LTTextbox.Text.Remove(sender.SelectionStart, sender.text.ToString.Length - sender.SelectionStart)
                         Me.LTTextbox.SelectionStart = Me.LTTextbox.TextLength
                         e.Handled = True
@@ -846,6 +846,9 @@ Handles LTTextbox.KeyDown
                 ' Mostramos el resultado
                 FormCalendar.Height = 24 '1 + 22
                 FormCalendar.ShowDialog()
+                Timer.Stop()
+                Timer.Dispose()
+                FormCalendar.Dispose()
             Else
                 mCalendarioVisible = False
                 Calendario.Dispose()
@@ -964,15 +967,15 @@ Handles LTTextbox.DoubleClick
                 End Select
                 ' Comprobamos los límites mínimo y máximo
                 If mError = Err3ABox.SinError Then
-                    ' Dates are compared as dates through CDate. Other types compare the bound,
-                    ' converted by fnValor, with the current text. A value out of range clears the
-                    ' field.
+                    ' Dates are compared as dates through CDate, and times as minutes. Other types
+                    ' compare the bound, converted by fnValor, with the current text. A value out of
+                    ' range clears the field.
                     If Not mTipoDato = enumTipoDato.Fecha And Not mTipoDato = enumTipoDato.FechaCalendario Then
-                        If mValMin <> "" AndAlso fnValor(mValMin) > varDato Then
+                        If mValMin <> "" AndAlso If(mTipoDato = enumTipoDato.Hora, fnMinutosHora(mValMin) > fnMinutosHora(varDato), CBool(fnValor(mValMin) > varDato)) Then
                             mError = Err3ABox.BajoMinimo
                             LTTextbox.Text = ""
                             varDato = LTTextbox.Text
-                        ElseIf mValMax <> "" AndAlso fnValor(mValMax) < varDato Then
+                        ElseIf mValMax <> "" AndAlso If(mTipoDato = enumTipoDato.Hora, fnMinutosHora(mValMax) < fnMinutosHora(varDato), CBool(fnValor(mValMax) < varDato)) Then
                             LTTextbox.Text = ""
                             varDato = LTTextbox.Text
                             mError = Err3ABox.SobreMaximo
@@ -1022,7 +1025,7 @@ Handles LTTextbox.DoubleClick
                     strDato = fnFormateaIBAN(strDato)
             End Select
             If mFormato <> "" Then
-                If mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario Then
+                If (mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario) And strDato <> "" Then
                     Dim datFecha As DateTime = DateTime.Parse(strDato)
                     strDato = datFecha.ToString(mFormato)
                 ElseIf EsTipoNumerico() Then
@@ -1030,7 +1033,7 @@ Handles LTTextbox.DoubleClick
                     ' separators.
                     strDato = Double.Parse(IIf(strDato = "-", 0, strDato)).ToString(mFormato)
                 End If
-            ElseIf mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario Then
+            ElseIf (mTipoDato = enumTipoDato.Fecha Or mTipoDato = enumTipoDato.FechaCalendario) And strDato <> "" Then
                 ' With no Formato, dates are always shown as dd/MM/yyyy.
                 strDato = DateTime.Parse(strDato).ToString("dd/MM/yyyy")
             End If
@@ -1187,7 +1190,7 @@ Handles LTTextbox.DoubleClick
             Exit Function
         End If
         ' Control para Saber Si es Empresa o particular'
-        If Asc(NIF) <> 88 And Not IsNumeric(NIF.Substring(0, 1)) Then
+        If (Asc(NIF) < 88 Or Asc(NIF) > 90) And Not IsNumeric(NIF.Substring(0, 1)) Then
             ' Calculamos la suma de pares'
             strNif = Mid(NIF, 2, 7)
             For lngContador = 2 To 6 Step 2
@@ -1220,15 +1223,16 @@ Handles LTTextbox.DoubleClick
             End If
         Else
             ' Calculamos el resto de NIF'
-            If Asc(NIF) = 88 Then
-                lngResto = Val(Mid(NIF, 2))
+            If Asc(NIF) >= 88 And Asc(NIF) <= 90 Then
+                lngResto = Val((Asc(NIF) - 88) & Mid(NIF, 2))
             Else
                 lngResto = Val(NIF.ToString.Substring(0, 8))
             End If
             If lngResto <> 0 Then
                 ' This is lngResto mod 23. The remainder plus one picks a letter from the table.
-                ' Example: 12345678 mod 23 = 14, and position 15 of the table is "Z". For an "X"
-                ' prefix, Val reads the digits after it and stops at the first non-digit.
+                ' Example: 12345678 mod 23 = 14, and position 15 of the table is "Z". An "X", "Y"
+                ' or "Z" prefix is read as 0, 1 or 2, and Val reads the digits after it and stops
+                ' at the first non-digit.
                 lngResto = lngResto - 23 * Int(lngResto / 23)
                 strCadena = "TRWAGMYFPDXBNJZSQVHLCKE"
                 fnLetraNIF = Asc(Mid(strCadena, lngResto + 1, 1))
@@ -1320,6 +1324,18 @@ Handles LTTextbox.DoubleClick
             Else
                 fnValidaHora = False
             End If
+        End If
+    End Function
+
+    Private Function fnMinutosHora(ByVal strHora As String) As Integer
+        ' Devuelve la hora en minutos sin modificar el cuadro de texto
+        Dim lngPos As Integer = InStr(strHora, ":")
+        If lngPos > 0 Then
+            Return CInt(Val(strHora.Substring(0, lngPos - 1)) * 60 + Val(Mid(strHora, lngPos + 1)))
+        ElseIf Len(strHora) <= 2 Then
+            Return CInt(Val(strHora) * 60)
+        Else
+            Return CInt(Val(Mid(strHora, 1, Len(strHora) - 2)) * 60 + Val(strHora.Substring(strHora.Length - 2, 2)))
         End If
     End Function
 

@@ -36,7 +36,8 @@ Public Class LTBoxTests
         Dim Entero = NuevaCaja(LTBox.enumTipoDato.Entero, 5)
         Dim Mb = NuevaCaja(LTBox.enumTipoDato.TipoNumeric, 4, 2)
         Mb.ValMin = "1"
-        Using f As New frmHost(Numero, Entero, Mb)
+        Dim SinLimite = NuevaCaja(LTBox.enumTipoDato.Numero)
+        Using f As New frmHost(Numero, Entero, Mb, SinLimite)
             Teclea(Caja(Numero), "-12a3.456")
             Assert.Equal("123,45", Numero.Text)
             Assert.Equal(123.45, Numero.Value)
@@ -46,6 +47,9 @@ Public Class LTBoxTests
             Teclea(Caja(Mb), "0,5")
             Assert.Equal({"Información"}, Sale(Mb, Sub(d) d.DialogResult = DialogResult.OK))
             Assert.Equal("", Mb.Text)
+            ' Caracteres 0, the default, sets no limit on the integer digits.
+            Teclea(Caja(SinLimite), "1234567")
+            Assert.Equal("1234567", SinLimite.Text)
         End Using
     End Sub
 
