@@ -41,9 +41,9 @@ Public Class LTComboBox
                 e.Graphics.DrawImage(Me.ImgCombo.Images(e.Index), New PointF(e.Bounds.Left, e.Bounds.Top))
                 ' Text starts one pixel past the image width, e.g. 16-pixel images put text at
                 ' Left + 17.
-                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, New SolidBrush(Color.Black), New PointF(e.Bounds.Left + Me.ImgCombo.ImageSize.Width + 1, e.Bounds.Top))
+                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, Brushes.Black, New PointF(e.Bounds.Left + Me.ImgCombo.ImageSize.Width + 1, e.Bounds.Top))
             Else
-                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, New SolidBrush(Color.Black), New PointF(1, e.Bounds.Top))
+                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, Brushes.Black, New PointF(1, e.Bounds.Top))
             End If
         End If
     End Sub
