@@ -165,7 +165,7 @@ Public Class Application
             If _PathLog.Exists Then
                 cRutaServicio = ""
                 Dim _str As StreamReader = New StreamReader(mRuta + "Debug.txt")
-                cRutaServicio = _str.ReadToEnd()
+                cRutaServicio = _str.ReadToEnd().Trim()
                 _str.Close()
                 Return cRutaServicio
             Else
@@ -310,7 +310,14 @@ Public Class Application
 
         If cNombreArchivo = "" Then Return ""
 
-        Dim cHashVersion As String = svrWSLTAdminUpdate.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cNombreArchivo.ToUpper().Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
+        Dim cHashVersion As String
+        Try
+            cHashVersion = svrWSLTAdminUpdate.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cNombreArchivo.ToUpper().Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
+            CType(svrWSLTAdminUpdate, ICommunicationObject).Close()
+        Catch
+            CType(svrWSLTAdminUpdate, ICommunicationObject).Abort()
+            Throw
+        End Try
         Dim crypto As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create()
 
 
