@@ -12,10 +12,11 @@ Public Class clsWcfSysaTroAdv
         Get
             Try
                 If IsNothing(_ConfigSysatro) Then
+                    Me.FinalizarLTParser()
                     Me.wcfSysaTroAdv_ServidorNegocios = Nothing
                     _ConfigSysatro = Me.wcfSysaTroAdv_ServidorNegocios.GetConfig
-                    If _ConfigSysatro Is Nothing Then Return Nothing
                     Me.FinalizarLTParser()
+                    If _ConfigSysatro Is Nothing Then Return Nothing
                 End If
                 Return _ConfigSysatro
             Catch ex As Exception
@@ -25,8 +26,13 @@ Public Class clsWcfSysaTroAdv
     End Property
     Public Sub FinalizarLTParser()
         If _wcfSysaTroAdv_IdProceso > 0 Then
-            Dim oProceso = Process.GetProcessById(_wcfSysaTroAdv_IdProceso)
-            oProceso.Kill()
+            Try
+                Dim oProceso = Process.GetProcessById(_wcfSysaTroAdv_IdProceso)
+                oProceso.Kill()
+            Catch ex As ArgumentException
+            Catch ex As InvalidOperationException
+            End Try
+            If Me._wcfSysaTroAdv_ServidorNegocios IsNot Nothing Then Me._wcfSysaTroAdv_ServidorNegocios.Abort()
             Me.wcfSysaTroAdv_ServidorNegocios = Nothing
             _wcfSysaTroAdv_IdProceso = 0
             _wcfSysaTroAdv_IdentificadorSesion = ""
@@ -46,6 +52,7 @@ Public Class clsWcfSysaTroAdv
             If _wcfSysaTroAdv_ServidorNegocios Is Nothing Then
                 _wcfSysaTroAdv_IdentificadorSesion = New Random().Next(1, 9999)
                 CargarWcfSysaTroAdv()
+                If _wcfSysaTroAdv_IdProceso = 0 Then Return Nothing
                 Dim URI As String = If(System.Configuration.ConfigurationManager.AppSettings("WcfSysaTroAdv"), "net.pipe://localhost/") & System.Windows.Forms.SystemInformation.UserName & "/SOLROLIA/" + _wcfSysaTroAdv_IdentificadorSesion
                 Dim datSysaTroAdv As New NetNamedPipeBinding(NetNamedPipeSecurityMode.None) With {
                     .OpenTimeout = New TimeSpan(2, 0, 0),
@@ -57,6 +64,8 @@ Public Class clsWcfSysaTroAdv
                 Try
                     _wcfSysaTroAdv_ServidorNegocios.Inicializa(0, "ADV")
                 Catch ex As Exception
+                    _wcfSysaTroAdv_ServidorNegocios.Abort()
+                    Me.FinalizarLTParser()
                     Return Nothing
                 End Try
                 Me._wcfSysaTroAdv_ServidorNegocios = _wcfSysaTroAdv_ServidorNegocios
@@ -79,6 +88,7 @@ Public Class clsWcfSysaTroAdv
             End While
             If Ventana = 0 Then
                 MsgBox("Se ha excedido el tiempo de espera mientras se cargaba el módulo de conexión con el aplicativo SysaTroAdv. TimeOut.")
+                Me.FinalizarLTParser()
                 Exit Sub
             End If
             If Ventana > 0 Then
@@ -87,7 +97,7 @@ Public Class clsWcfSysaTroAdv
             End If
 
         Catch ex As Exception
-
+            Me.FinalizarLTParser()
         End Try
     End Sub
 End Class
