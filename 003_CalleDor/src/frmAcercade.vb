@@ -35,7 +35,7 @@ Public Class frmAcercade
 
         LtTitleBar1.Titulo = My.Resources.resTitleAcercaDe
 
-        oversion = System.Reflection.Assembly.GetEntryAssembly.GetName.Version.ToString
+        oversion = If(System.Reflection.Assembly.GetEntryAssembly, System.Reflection.Assembly.GetExecutingAssembly).GetName.Version.ToString
 
         Dim oIdCliente As String
         Dim oCliente As String
