@@ -89,7 +89,7 @@ Public Class frmDatosCliente
     End Sub
     Private Sub CargaDatos()
         ' The default Date value 01/01/0001 is shown as an empty field.
-        If mclsCredenciales.pFechaAlta.Day <> 1 AndAlso mclsCredenciales.pFechaAlta.Month <> 1 AndAlso mclsCredenciales.pFechaAlta.Year <> 1 Then
+        If mclsCredenciales.pFechaAlta.Day <> 1 OrElse mclsCredenciales.pFechaAlta.Month <> 1 OrElse mclsCredenciales.pFechaAlta.Year <> 1 Then
             txtFechaAlta.Text = mclsCredenciales.pFechaAlta.ToString("dd/MM/yyyy")
         Else
             txtFechaAlta.Text = ""
@@ -106,7 +106,7 @@ Public Class frmDatosCliente
         txtProvincia.Text = mclsCredenciales.pProvincia
         txtCP.Text = mclsCredenciales.pCP
         txtEmail.Text = mclsCredenciales.pEmail
-        chkNoRecibir.Checked = CBool(mclsCredenciales.pRecibirInformacion)
+        chkNoRecibir.Checked = Not CBool(mclsCredenciales.pRecibirInformacion)
 
     End Sub
     Private Sub ActivaRegistro(ByVal bActivar As Boolean)
@@ -116,8 +116,8 @@ Public Class frmDatosCliente
             ' Passes the inverse, so registration mode leaves the fields editable. The designer
             ' creates them all read-only.
             ActivaControles(Not bActivar)
-            ' This text is parsed back with CDate when registering, so it must stay readable under
-            ' the current culture.
+            ' This text is parsed back with the same format when registering, so it must keep
+            ' this format.
             txtFechaAlta.Text = Now.ToString("dd/MM/yyyy")
             txtApellidos.Text = ""
             txtNombre.Text = ""
@@ -172,7 +172,7 @@ Public Class frmDatosCliente
             ' result from the email check means the address is already registered.
             If ComprobarDatos() Then
                 If Not ComprobarEmail(txtEmail.Text) Then
-                    If RegistroCliente(CType(cbTipo.SelectedItem, miItem2).Value, CDate(txtFechaAlta.Text), txtApellidos.Text, txtNombre.Text, txtEmail.Text, txtDomicilio.Text, txtCP.Text, txtProvincia.Text, txtPoblacion.Text,
+                    If RegistroCliente(CType(cbTipo.SelectedItem, miItem2).Value, Date.ParseExact(txtFechaAlta.Text, "dd/MM/yyyy", System.Globalization.CultureInfo.CurrentCulture), txtApellidos.Text, txtNombre.Text, txtEmail.Text, txtDomicilio.Text, txtCP.Text, txtProvincia.Text, txtPoblacion.Text,
                                                   txtTelefono1.Text, txtTelefono2.Text, txtFax.Text, txtMovil.Text, txtPass.Text, chkNoRecibir.Checked) Then
                         MsgBox(My.Resources.Resources.resDatosClienteMsgBox2, MsgBoxStyle.Information, My.Resources.Resources.resDatosClienteMsgBox2Title)
                         ' pParent must not be Nothing here. Otherwise the exception is logged and
@@ -265,11 +265,12 @@ Public Class frmDatosCliente
         End If
     End Function
     Private Function ComprobarEmail(ByVal cEmail As String) As Boolean
+        Dim oClient As WSLTAdminCliente.ClientesClient = Nothing
         Try
             Dim cRuta As String = m_oParent.mApplicationDlg.pServiceRutaClientes
             ' Transport security requires an https address in cRuta. An http address fails before
             ' any call is made.
-            Dim oClient As New WSLTAdminCliente.ClientesClient(New System.ServiceModel.BasicHttpBinding With {.Security = New System.ServiceModel.BasicHttpSecurity With {.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport}}, _
+            oClient = New WSLTAdminCliente.ClientesClient(New System.ServiceModel.BasicHttpBinding With {.Security = New System.ServiceModel.BasicHttpSecurity With {.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport}}, _
                                                     New System.ServiceModel.EndpointAddress(cRuta))
             Return oClient.ComprobarEmail(cEmail)
         Catch exc As Exception
@@ -277,6 +278,8 @@ Public Class frmDatosCliente
             ' Rethrown rather than returning False, so a failed check is not read as "email free"
             ' and registration does not go ahead.
             Throw
+        Finally
+            CerrarCliente(oClient)
         End Try
 
 
@@ -285,9 +288,10 @@ Public Class frmDatosCliente
                                     ByVal cEmail As String, ByVal cDomicilio As String, ByVal cCP As String, ByVal cProvincia As String, ByVal cPoblacion As String,
                                     ByVal cTelefono1 As String, ByVal cTelefono2 As String, ByVal cFax As String, ByVal cMovil As String, ByVal cContrasena As String,
                                     ByVal bNoRecibirInfo As Boolean) As Boolean
+        Dim oClient As WSLTAdminCliente.ClientesClient = Nothing
         Try
             Dim cRuta As String = m_oParent.mApplicationDlg.pServiceRutaClientes
-            Dim oClient As New WSLTAdminCliente.ClientesClient(New System.ServiceModel.BasicHttpBinding With {.Security = New System.ServiceModel.BasicHttpSecurity With {.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport}}, _
+            oClient = New WSLTAdminCliente.ClientesClient(New System.ServiceModel.BasicHttpBinding With {.Security = New System.ServiceModel.BasicHttpSecurity With {.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport}}, _
                                                      New System.ServiceModel.EndpointAddress(cRuta))
             ' The check box means "do not receive", and the service takes the opposite flag. The
             ' selected language is sent as text.
@@ -300,8 +304,22 @@ Public Class frmDatosCliente
             ' function returns its default value. The caller then shows the registration-failed
             ' message.
             Return False
+        Finally
+            CerrarCliente(oClient)
         End Try
     End Function
+    Private Sub CerrarCliente(ByVal oClient As WSLTAdminCliente.ClientesClient)
+        If oClient Is Nothing Then Return
+        Try
+            If oClient.State = System.ServiceModel.CommunicationState.Faulted Then
+                oClient.Abort()
+            Else
+                oClient.Close()
+            End If
+        Catch
+            oClient.Abort()
+        End Try
+    End Sub
 
 #End Region
 
