@@ -87,8 +87,10 @@ Public Class frmDescargaUpdate
 
     Private Sub DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
 
-        ' A cancelled download leaves a partial file, which is deleted here.
-        If (e.Cancelled = True) Then
+        DirectCast(sender, System.Net.WebClient).Dispose()
+        ' A cancelled or failed download leaves a partial file, which is deleted here.
+        If (e.Cancelled = True) OrElse e.Error IsNot Nothing Then
+            If e.Error IsNot Nothing Then ellaLia.clsUtils.Logs(e.Error.Message, mApplication.Config.Ruta)
             EliminarFile(m_cFileDownloaded)
             Me.Close()
         Else
