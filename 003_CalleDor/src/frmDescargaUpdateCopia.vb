@@ -101,6 +101,7 @@ Public Class frmDescargaUpdateCopia
                 MsgBox(GetErrorChilkat(ftp.LastErrorXml))
                 mbError = True
                 DesconectarFTP()
+                Close()
                 Exit Sub
             End If
         End If
@@ -119,6 +120,7 @@ Public Class frmDescargaUpdateCopia
                 EliminarFile(cLocalFile)
                 DesconectarFTP()
                 Close()
+                Exit Sub
             End If
         End If
 
