@@ -169,11 +169,13 @@ Public Class frmDesignSing
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         Dim g As Graphics = e.Graphics
         ' While dragging, the live rectangle is drawn. Otherwise the last committed one is drawn.
-        If (m_locked = True) Then
-            g.DrawRectangle(New Pen(m_lineColor), GetRectangle(m_pt1, m_pt2))
-        Else
-            g.DrawRectangle(New Pen(m_lineColor), m_rect)
-        End If
+        Using oPen As New Pen(m_lineColor)
+            If (m_locked = True) Then
+                g.DrawRectangle(oPen, GetRectangle(m_pt1, m_pt2))
+            Else
+                g.DrawRectangle(oPen, m_rect)
+            End If
+        End Using
     End Sub
 
     Private Function GetRectangle(ByVal pt1 As Point, ByVal pt2 As Point) As Rectangle
