@@ -112,6 +112,8 @@ Public Class frmFirmaHolografica
     End Sub
 
     Private Sub ControlForma_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
+        If lin.Xini = 0 Then lin.Xini = e.X
+        If lin.Yini = 0 Then lin.Yini = e.Y
         lin.Xfin = e.X
         lin.Yfin = e.Y
         Dibujar()
@@ -128,6 +130,9 @@ Public Class frmFirmaHolografica
     End Sub
 
     Private Sub ResetFirma()
+        Dim oldImage As Bitmap = image
+        If g IsNot Nothing Then g.Dispose()
+        If m_oPen IsNot Nothing Then m_oPen.Dispose()
         m_oPen = New Pen(m_oColor, m_oWidth)
         image = New Bitmap(Me.PictureBox1.Width, Me.PictureBox1.Height)
         g = Graphics.FromImage(image)
@@ -136,6 +141,7 @@ Public Class frmFirmaHolografica
         ' copying.
         m_oImage = image
         Me.PictureBox1.Image = image
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
