@@ -14,9 +14,10 @@ Public Class frmLTCertificadocs
         Do
         Loop Until prcAplicacion.Responding
 
-        ' The window is matched by exact title; if none is found the handle stays zero and
+        ' The window is the main window of the started process; if none is found the handle stays zero and
         ' resizing does nothing.
-        hWndApp = WinAPI.FindWindow(vbNullString, "LTEmail: Correo electrónico")
+        hWndApp = prcAplicacion.MainWindowHandle
+        prcAplicacion.Dispose()
 
     End Sub
 
