@@ -28,9 +28,9 @@ Public Class frmLangs
         For i As Integer = 0 To mApplication.Config.pLanguages.Count - 1
             mLanguage = CType(cbLanguages.Items(i), ellaLia.miItem)
             If cbLanguages.GetItemChecked(i) Then
-                CType(pApplication.Config.pLanguages(i), ellaLia.miItem).Value = "1"
+                mLanguage.Value = "1"
             Else
-                CType(pApplication.Config.pLanguages(i), ellaLia.miItem).Value = "0"
+                mLanguage.Value = "0"
             End If
 
         Next
@@ -44,11 +44,11 @@ Public Class frmLangs
         ' Any Value other than "1" shows as unchecked.
         For i As Integer = 0 To mApplication.Config.pLanguages.Count - 1
             mLanguage = CType(mApplication.Config.pLanguages(i), ellaLia.miItem)
-            cbLanguages.Items.Add(mLanguage)
+            Dim mIndex As Integer = cbLanguages.Items.Add(mLanguage)
             If mLanguage.Value = "1" Then
-                cbLanguages.SetItemChecked(i, True)
+                cbLanguages.SetItemChecked(mIndex, True)
             Else
-                cbLanguages.SetItemChecked(i, False)
+                cbLanguages.SetItemChecked(mIndex, False)
             End If
         Next
 
