@@ -65,8 +65,8 @@ Public Class frmMain
             Try
 
                 ' Outside WCF mode an unsaved document goes through Save As when pNET is False and
-                ' is saved in place when it is True. Save errors are swallowed and closing carries
-                ' on.
+                ' is saved in place when it is True. A save error is logged and shown, and the
+                ' close is abandoned.
                 If mApplicartionDlg.pNET = False Then
                     If mfrmDocumentos.m_bGuardado = False Then
                         If MsgBox(My.Resources.resMainMsgBox1, MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Resources.resTitleGuardar) = MsgBoxResult.Yes Then
@@ -89,7 +89,9 @@ Public Class frmMain
                     End If
                 End If
             Catch ex As Exception
-
+                Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
+                MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.resTitleGuardar)
+                Exit Sub
             End Try
         Else
 
@@ -129,8 +131,9 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' bClose comes back False only when the user declines to save, and the caller restarts only
-    ''' while it is still True. Save errors are swallowed and leave it True.
+    ''' bClose comes back False when the user declines to save or the save fails, and the caller
+    ''' restarts only while it is still True. Save errors are logged and shown, set it False and
+    ''' leave the document open.
     ''' </summary>
     Public Sub ResetApp(ByRef bClose As Boolean)
 
@@ -159,7 +162,10 @@ Public Class frmMain
                 End If
             End If
         Catch ex As Exception
-
+            bClose = False
+            Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.resTitleGuardar)
+            Exit Sub
         End Try
         ' Both branches close and dispose the viewer, so the document is closed whatever the
         ' answer. Failures here are ignored.
@@ -365,6 +371,7 @@ Public Class frmMain
 
         Dim oEndpoint As New System.ServiceModel.EndpointAddress(cUrlServer)
         Dim oClientSoap As New WSLTAdminUpdates.UpdatesClient(oBindingSoap, oEndpoint)
+        Try
 
         Dim oUpdate = mApplicartionDlg.mApplication.newUpdates()
         Dim cFileNameDownload = oUpdate.ComprobateDownloadedUpdate(cVersion)
@@ -430,6 +437,21 @@ Public Class frmMain
             End If
         End If
 
+        Finally
+            CerrarCliente(oClientSoap)
+        End Try
+    End Sub
+
+    Private Sub CerrarCliente(oClient As System.ServiceModel.ICommunicationObject)
+        Try
+            If oClient.State = System.ServiceModel.CommunicationState.Faulted Then
+                oClient.Abort()
+            Else
+                oClient.Close()
+            End If
+        Catch ex As Exception
+            oClient.Abort()
+        End Try
     End Sub
     Private Sub tbPageInicio_Resize(sender As Object, e As EventArgs) Handles tbPageInicio.Resize
 
@@ -491,7 +513,7 @@ Public Class frmMain
     Private Sub lnkAcercade_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkAcercade.LinkClicked
         Dim fAboutBox As New frmAcercade()
         fAboutBox.pApplicationDlg = mApplicartionDlg
-        fAboutBox.pApplication = mApplication
+        fAboutBox.pApplication = mApplicartionDlg.mApplication
 
 
         fAboutBox.ShowDialog(Me)
@@ -560,7 +582,14 @@ Public Class frmMain
         Dim oEndpoint As New System.ServiceModel.EndpointAddress(cUrlClientes)
         Dim oClientSoap As WSLTAdminCliente.IClientes
         oClientSoap = New WSLTAdminCliente.ClientesClient(oBindingSoap, oEndpoint)
-        Dim sKey = oClientSoap.IrACursos(mApplicartionDlg.pCredenciales.pIdCliente)
+        Dim sKey As String = ""
+        Try
+            sKey = oClientSoap.IrACursos(mApplicartionDlg.pCredenciales.pIdCliente)
+        Catch ex As Exception
+            Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
+        Finally
+            CerrarCliente(DirectCast(oClientSoap, System.ServiceModel.ICommunicationObject))
+        End Try
         ' An empty key makes the course link show resMainMsgBox5 instead of opening the page.
         If sKey <> "" Then
             Dim cLang As String = ""
