@@ -63,13 +63,12 @@ Public Class frmPedirNombreFichero
             End If
         End If
 
-        ' The match is case-sensitive, so a name ending in ".PDF" goes to the branch that appends
-        ' ".pdf".
-        If txtTexto.Text.Contains(".pdf") Then
+        ' The match ignores case, so a name ending in ".PDF" keeps its extension.
+        If txtTexto.Text.ToLower.Contains(".pdf") Then
 
-            ' Takes the four characters from the last dot, so "acta.pdf.bak" yields ".bak" and is
+            ' Takes up to four characters from the last dot, so "acta.pdf.bak" yields ".bak" and is
             ' saved as "acta.pdf.bak.pdf".
-            Dim cExtension As String = txtTexto.Text.Substring(txtTexto.Text.ToString.LastIndexOf("."), 4).ToLower
+            Dim cExtension As String = Mid(txtTexto.Text, txtTexto.Text.ToString.LastIndexOf(".") + 1, 4).ToLower
 
             If cExtension = ".pdf" Then
                 m_strNombreFichero = txtTexto.Text
