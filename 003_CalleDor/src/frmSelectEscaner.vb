@@ -201,13 +201,16 @@ Public Class frmSelectEscaner
 
         System.IO.File.WriteAllBytes(mApplication.Config.Ruta & fic, New System.Text.UTF8Encoding(True).GetBytes(CParam))
 
+        Dim bSinEscaner As Boolean = Not rbEztwain.Checked AndAlso cbScanners.SelectedIndex < 0
         If rbEztwain.Checked Then
             ScanMultiPageEZTwain(chkOCR.Checked)
         Else
             ScanNicomsoft()
         End If
 
-        Me.Close()
+        If Not bSinEscaner Then
+            Me.Close()
+        End If
     End Sub
     Private Sub ScanNicomsoft()
         Ocupado("Escaneando ....")
@@ -215,6 +218,7 @@ Public Class frmSelectEscaner
         Dim Si As Integer = cbScanners.SelectedIndex
         If Si < 0 Then
             MsgBox(My.Resources.resSelectEscanerMsgBox2, MsgBoxStyle.Exclamation, My.Resources.resTitleAviso)
+            Libre()
             Return
         End If
         ' Flags add up as follows: source 1 adds 2, source 2 adds 4, and no UI adds 1. Source 2
@@ -231,6 +235,7 @@ Public Class frmSelectEscaner
 
         Dim nPage As Integer = 1
         Dim TiffImage As System.Drawing.Image = Nothing
+        Dim TiffStream As System.IO.MemoryStream = Nothing
         Do
             Dim ret As Integer = mclsGeneraOCRPDF.Scan_ScanToImg(Si, flags)
 
@@ -255,6 +260,7 @@ Public Class frmSelectEscaner
                 ' on it. It must not be disposed until CloseTiff has run.
                 If nPage = 1 Then
                     TiffImage = imgNew
+                    TiffStream = ms
                     If Not System.IO.File.Exists(mclsGeneraOCRPDF.m_cRutaTiffTemp) Then
                         imgNew.Save(mclsGeneraOCRPDF.m_cRutaTiffTemp, System.Drawing.Imaging.ImageFormat.Tiff)
                     End If
@@ -266,8 +272,10 @@ Public Class frmSelectEscaner
                 End If
                 nPage += 1
 
-                ms.Dispose()
-                ms.Close()
+                If ms IsNot TiffStream Then
+                    ms.Dispose()
+                    ms.Close()
+                End If
             End If
 
         Loop While (Not (cbSrc.SelectedIndex <> 0) AndAlso (MsgBox(My.Resources.resSelectEscanerMsgBox3, MsgBoxStyle.YesNo + MsgBoxStyle.Question) = MsgBoxResult.Yes))
@@ -280,6 +288,10 @@ Public Class frmSelectEscaner
             Catch ex As Exception
 
             End Try
+        End If
+
+        If TiffStream IsNot Nothing Then
+            TiffStream.Dispose()
         End If
 
         If ProcesaDocumento(chkOCR.Checked, IIf(cbSrc.SelectedIndex = 0, False, True)) Then
@@ -385,6 +397,7 @@ Public Class frmSelectEscaner
                 End If
 
                 If resp <> 0 Then
+                    EZTwain.DIB_Free(CInt(ErrCode))
                     Exit Do
                 End If
 
@@ -397,7 +410,10 @@ Public Class frmSelectEscaner
                 EZTwain.DIB_Free(CInt(ErrCode))
             Loop While (EZTwain.TWAIN_State > 5 Or Not (EZTwain.TWAIN_IsFeederSelected = 1) Or Not bUsarFeeder)
             If Not bOCR Then
-                resp = EZTwain.TWAIN_EndMultipageFile()
+                Dim respFin As Long = EZTwain.TWAIN_EndMultipageFile()
+                If resp = 0 Then
+                    resp = respFin
+                End If
             End If
             Try
                 If System.IO.File.Exists(mclsGeneraOCRPDF.m_cRutaTiffTemp) Then
