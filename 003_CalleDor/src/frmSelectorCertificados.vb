@@ -211,6 +211,7 @@ Public Class frmSelectorCertificados
         Catch ex As Exception
 
             ' Ha ocurrido un error buscando los certificados.
+            bkOK.Enabled = False
             ellaLia.clsUtils.Logs(ex.Message, mApplication.Config.Ruta)
             ' The catch needs mApplication for the log path, so pApplication must be set before
             ' the form loads.
@@ -319,6 +320,7 @@ Public Class frmSelectorCertificados
         frmFirma.ShowDialog(Me)
         ' If the drawing dialog is cancelled, any image chosen before is kept.
         If frmFirma.pSeguir Then
+            If m_oImageFirma IsNot Nothing Then m_oImageFirma.Dispose()
             m_oImageFirma = frmFirma.pImage
         End If
     End Sub
@@ -330,6 +332,7 @@ Public Class frmSelectorCertificados
             If Not opFile.FileName = "" Then
                 Try
                     ' GDI+ keeps the file open for as long as this Bitmap lives.
+                    If m_oImageFirma IsNot Nothing Then m_oImageFirma.Dispose()
                     m_oImageFirma = New Bitmap(opFile.FileName)
                 Catch ex As Exception
                     ' A file that cannot be read clears any image chosen before.
