@@ -147,7 +147,7 @@ Public Class frmSello
     Private mclsSello As ellaLia.clsSello
     Private m_oImg As System.Drawing.Image = Nothing
     Private m_oPoint As PointF
-    Private m_bSeguir As Boolean = True              'Propiedad que almacena si le damos a aceptar cerraremos o no el formulario del sello.
+    Private m_bSeguir As Boolean = False             'Propiedad que almacena si le damos a aceptar cerraremos o no el formulario del sello.
     Private m_cRutaImg As String = ""
     Private oPositionText As New Point(0, 0)
     Private m_oColorTexto As Color = Color.Black
@@ -251,7 +251,7 @@ Public Class frmSello
         Try
             ' A missing or unreadable folder is swallowed and leaves the combo empty.
             ' SeleccionaSelloInicial then creates a Default stamp.
-            Dim lstArchivos() As String = Directory.GetFiles(m_cRutaSellos, "*.xml", SearchOption.AllDirectories)
+            Dim lstArchivos() As String = Directory.GetFiles(m_cRutaSellos, "*.xml", SearchOption.TopDirectoryOnly)
             For i As Integer = 0 To lstArchivos.Count - 1 Step 1
                 Dim oFichero As New FileInfo(lstArchivos(i))
                 ' Predeterminado.xml is the copy written for the default stamp, so it is not
@@ -371,7 +371,7 @@ Public Class frmSello
         ' AÑADIMOS TEXTO.
 
         ' Generamos el texto a introducir.
-        Dim cText As String = "Texto_" & Rnd().ToString
+        Dim cText As String = "Texto_" & Guid.NewGuid().ToString("N")
 
         ' Introducimos el texto en al colección.
         mclsSello.TextAdd(cText, ellaLia.clsObjTexto.eTypeObjText.Texto, My.Resources.resNuevoTexo, Nothing, Nothing, 0, 0)
@@ -411,6 +411,9 @@ Public Class frmSello
 
                 ' Instanciamos un pictureBox de la colección y rellenamos sus valores
                 mclsSello.ImageAdd(byteImage, 0, 0)
+
+                Dim templistaImagen As PictureBox = oPicContenedor.Controls.Find(mclsSello.GetImage().pName, True)(0)
+                AñadirHandler(templistaImagen)
 
             Else
 
@@ -576,6 +579,7 @@ Public Class frmSello
                         mOutlineDrawn = False
                     End If
             End Select
+            g.Dispose()
 
             ' mEdge is only recomputed while no resize is in progress. Once the button is down on
             ' an edge, that edge keeps resizing even after the pointer leaves the band.
@@ -1053,7 +1057,9 @@ Public Class frmSello
 
             Dim ms2 As New MemoryStream(mclsSello.m_oImage.pByteArray)
 
-            templistaImagen.Image = Image.FromStream(ms2)
+            Using oImgTmp As Image = Image.FromStream(ms2)
+                templistaImagen.Image = New Bitmap(oImgTmp)
+            End Using
             ms2.Close()
 
             templistaImagen.Location = mclsSello.m_oImage.pPoint
