@@ -37,6 +37,7 @@ Public Class frmSelloObjTexto
             ' Rnd gives a value in [0, 1), so the name looks like "Texto_0.5".
             Dim mName As String = "Texto_" & Rnd().ToString
             m_oclsObjTexto = New clsObjTexto(mName, eTypeObjText.Texto_plano, My.Resources.resNuevoTexo, Nothing, System.Drawing.Color.Black.ToArgb, 0, 0)
+            m_cTexto = m_oclsObjTexto.pText
         Else
             m_oclsObjTexto = oclsObjTexto
             m_cTexto = m_oclsObjTexto.pText
