@@ -44,6 +44,7 @@ Public Class frmSeparaPDFs
     Private m_nTotalPages As Integer = 0
     Private m_oParent As frmDocumentos
     Private oPictureZoom As PictureBox
+    Private m_oCursorZoomOut As Cursor = Nothing
     Public Sub New(ByVal oApplication As ellaLia.Application,
                     ByVal oSourcePdf As String, ByVal mclsSolroLiaSharp As ellaLia.SOLROLIASharp, ByVal mParent As frmDocumentos, ByVal nTotalPages As Integer)
 
@@ -132,7 +133,11 @@ Public Class frmSeparaPDFs
 
             Dim oSize2 As Size = ellaLia.clsUtils.GetSize(mHeigthForm, mHeigthForm, myPdfBitmap.Image)
             Dim myCallback As Image.GetThumbnailImageAbort = New Image.GetThumbnailImageAbort(AddressOf Me.ThumbnailCallback)
+            Dim oOldImage As Image = oPictureZoom.Image
             oPictureZoom.Image = myPdfBitmap.Image.GetThumbnailImage(oSize2.Width, oSize2.Height, myCallback, System.IntPtr.Zero)
+            If oOldImage IsNot Nothing Then
+                oOldImage.Dispose()
+            End If
             oPictureZoom.Width = oPictureZoom.Image.Width
             oPictureZoom.Height = oPictureZoom.Image.Height
 
@@ -186,7 +191,8 @@ Public Class frmSeparaPDFs
     End Sub
 
     Private Sub frmDocumentos_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        Me.ProcessCmdKey(sender, e.KeyData)
+        Dim oMsg As New System.Windows.Forms.Message
+        Me.ProcessCmdKey(oMsg, e.KeyData)
     End Sub
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, keyData As System.Windows.Forms.Keys) As Boolean
         Select Case keyData
@@ -199,8 +205,11 @@ Public Class frmSeparaPDFs
     End Function
     Private Sub oPictureZoom_MouseHover(sender As Object, e As EventArgs)
         Try
-            Dim bMap As Bitmap = My.Resources.zoom_out
-            oPictureZoom.Cursor = New Cursor(bMap.GetHicon)
+            If m_oCursorZoomOut Is Nothing Then
+                Dim bMap As Bitmap = My.Resources.zoom_out
+                m_oCursorZoomOut = New Cursor(bMap.GetHicon)
+            End If
+            oPictureZoom.Cursor = m_oCursorZoomOut
         Catch ex4 As Exception
 
         End Try
@@ -316,8 +325,8 @@ Public Class frmSeparaPDFs
                         Next
                     Else
                         oArrayPag(j) = Integer.Parse(oArray(i))
+                        j += 1
                     End If
-                    j += 1
                 Next
 
                 Array.Sort(Of Integer)(oArrayPag)
