@@ -101,7 +101,7 @@ Public Class frmSeparaPDFsAuto
             If rbAutomatico.Checked = True Then
                 ' The limit must be strictly below the total. For example, 10 pages with a limit
                 ' of 10 gives the warning, since no split would result.
-                If CInt(txtNPag.Text) < CInt(lblTotalPaginas.Text) Then
+                If IsNumeric(txtNPag.Text) AndAlso CInt(txtNPag.Text) < CInt(lblTotalPaginas.Text) Then
                     ' pAutomatico True means split by pages. The size route below leaves it False,
                     ' so callers tell the two choices apart by this flag.
                     m_bManual = False
@@ -114,7 +114,7 @@ Public Class frmSeparaPDFsAuto
             Else
                 ' The file size is read back from the label text written in the constructor, so
                 ' the " MB" suffix and number format there must stay in step with this parse.
-                If CDbl(txtMb.Text) < CDbl(lblTotalMbArchivo.Text.ToUpper.Replace(" MB", "")) Then
+                If IsNumeric(txtMb.Text) AndAlso CDbl(txtMb.Text) < CDbl(lblTotalMbArchivo.Text.ToUpper.Replace(" MB", "")) Then
                     m_bManual = False
                     m_bAutomatico = False
                     m_bSeguir = True
