@@ -670,7 +670,7 @@ Public Class frmMain
     End Sub
 
     Private Sub pbCatalan_Click(sender As Object, e As EventArgs) Handles pbCatalan.Click
-        Call CambiaIdioma("ca-CA")
+        Call CambiaIdioma("ca-ES")
     End Sub
 
     Private Sub pbPortugal_Click(sender As Object, e As EventArgs) Handles pbPortugal.Click

@@ -461,7 +461,7 @@ Public Class frmSplash
     End Sub
 
     Private Sub pbCatalan_Click(sender As Object, e As EventArgs) Handles pbCatalan.Click
-        CambiaIdioma("ca-CA")
+        CambiaIdioma("ca-ES")
     End Sub
 
     Private Sub pbPortugal_Click(sender As Object, e As EventArgs) Handles pbPortugal.Click
