@@ -56,7 +56,7 @@ Public Class SOLROLIASharp
         cDoc.Save(oNewPdf)
         cDoc.Close()
 
-        ReDim cData(oNewPdf.ToArray.Length)
+        ReDim cData(oNewPdf.ToArray.Length - 1)
         oNewPdf.ToArray.CopyTo(cData, 0)
         oNewPdf.Dispose()
         oNewPdf.Close()
@@ -97,7 +97,7 @@ Public Class SOLROLIASharp
         ' 1 to 3. pageFrom -1 takes every page.
         For idx As Integer = 0 To cDoc.PageCount - 1
             If pageFrom <> -1 Then
-                If pageFrom - 1 <= idx AndAlso pageTo - 1 >= idx Then
+                If pageFrom - 1 <= idx AndAlso (pageTo = -1 OrElse pageTo - 1 >= idx) Then
                     oPages = cDoc.Pages(idx)
                     oDoc.AddPage(oPages)
                     oPages = Nothing
@@ -114,7 +114,7 @@ Public Class SOLROLIASharp
         oDoc.Save(oNewPdf)
         oDoc.Close()
 
-        ReDim cData(oNewPdf.ToArray.Length)
+        ReDim cData(oNewPdf.ToArray.Length - 1)
         oNewPdf.ToArray.CopyTo(cData, 0)
         oNewPdf.Dispose()
         oNewPdf.Close()
@@ -165,7 +165,7 @@ Public Class SOLROLIASharp
         oDoc.Save(oNewPdf)
         oDoc.Close()
 
-        ReDim cData(oNewPdf.ToArray.Length)
+        ReDim cData(oNewPdf.ToArray.Length - 1)
         oNewPdf.ToArray.CopyTo(cData, 0)
         oNewPdf.Dispose()
         oNewPdf.Close()
@@ -235,7 +235,7 @@ Public Class SOLROLIASharp
         oDoc.Save(oNewPdf)
         oDoc.Close()
 
-        ReDim cData(oNewPdf.ToArray.Length)
+        ReDim cData(oNewPdf.ToArray.Length - 1)
         oNewPdf.ToArray.CopyTo(cData, 0)
 
         oNewPdf.Dispose()
@@ -515,7 +515,7 @@ Public Class SOLROLIASharp
                 nSumaSalir = 0
                 cDocSalida.Close()
 
-                ReDim cData(oNewPdf.ToArray.Length)
+                ReDim cData(oNewPdf.ToArray.Length - 1)
                 oNewPdf.ToArray.CopyTo(cData, 0)
                 oNewPdf.Dispose()
                 oNewPdf.Close()
@@ -553,7 +553,7 @@ Public Class SOLROLIASharp
         If lSepara = False Then
             cDocSalida.Close()
 
-            ReDim cData(oNewPdf.ToArray.Length)
+            ReDim cData(oNewPdf.ToArray.Length - 1)
             oNewPdf.ToArray.CopyTo(cData, 0)
             oNewPdf.Dispose()
             oNewPdf.Close()
