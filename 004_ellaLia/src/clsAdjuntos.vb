@@ -45,7 +45,7 @@ Public Class clsAdjuntos
     End Function
     '---
     Function RemoveAdjunto(cRutaFile As String, cRutaFileTemp As String, cName As String) As Boolean
-        Dim oReader As iTextSharp.text.pdf.PdfReader
+        Dim oReader As iTextSharp.text.pdf.PdfReader = Nothing
         Dim oNames As iTextSharp.text.pdf.PdfDictionary
         Try
             oReader = New iTextSharp.text.pdf.PdfReader(cRutaFile)
@@ -75,7 +75,7 @@ Public Class clsAdjuntos
                                 oArrayEmbebbed.Remove(i - 1)
                                 ' The edited names array is written to the temporary path. The
                                 ' source file is left as it was.
-                                Dim stamper As PdfStamper = New PdfStamper(oReader, New FileStream(cRutaFileTemp, FileMode.OpenOrCreate))
+                                Dim stamper As PdfStamper = New PdfStamper(oReader, New FileStream(cRutaFileTemp, FileMode.Create))
                                 stamper.Close()
                                 ' Only the first matching attachment is removed.
                                 Return True
@@ -92,13 +92,17 @@ Public Class clsAdjuntos
             ' Any read, parse or write failure also comes back as False, so callers cannot tell it
             ' from "not found".
             Return False
+        Finally
+            If Not oReader Is Nothing Then
+                oReader.Close()
+            End If
         End Try
         Return False
     End Function
     '----
     Function GetAdjunto(m_cRutaFile As String, cName As String) As Byte()
         Dim oArray As PdfArray = GetArrayEnbedded(m_cRutaFile)
-        Dim nAttachmentsCount As Integer = CInt(oArray.ArrayList.Count / 2)
+        Dim nAttachmentsCount As Integer = If(oArray Is Nothing, 0, CInt(oArray.ArrayList.Count / 2))
         Dim aAttachments As New ArrayList
         If nAttachmentsCount > 0 Then
             For i = 1 To oArray.Size - 1
@@ -154,9 +158,9 @@ Public Class clsAdjuntos
     ' Only the tree key is optional. Evil can omit it 
     ' but show the file list in the "Attachments" pane of the Reader. 
     Private Function GetArrayEnbedded(m_cRutaFile As String) As PdfArray
-        Dim oPDFReader As PdfReader = New PdfReader(m_cRutaFile)
+        Dim oPDFReader As PdfReader = New PdfReader(File.ReadAllBytes(m_cRutaFile))
         Dim oNames As PdfDictionary = oPDFReader.Catalog.GetAsDict(PdfName.NAMES)
-        If Not oNames Is Nothing Then
+        If Not oNames Is Nothing AndAlso Not oNames.GetAsDict(PdfName.EMBEDDEDFILES) Is Nothing Then
             ' Only a flat /Names array at the top of the tree is read.
             Return oNames.GetAsDict(PdfName.EMBEDDEDFILES).GetAsArray(PdfName.NAMES)
         Else
@@ -205,7 +209,7 @@ Public Class clsAdjuntos
             ' to the document catalog and specify 
             ' the dictionary as its value. 
 
-            oStamper.Writer.AddFileAttachment(New FileInfo(attachments(n)).Name.Substring(0, New FileInfo(attachments(n)).Name.LastIndexOf(".")), spec)
+            oStamper.Writer.AddFileAttachment(Path.GetFileNameWithoutExtension(New FileInfo(attachments(n)).Name), spec)
             ' You can make it more helpfull for 
             ' the used by adding an embedded file 
             ' and the source file modifitation date 
