@@ -260,9 +260,9 @@ Public Class clsCredenciales
 
         Me.pTipoCliente = oDR("TIPO").ToString()
         Try
-            ' The date is round-tripped through dd/MM/yyyy to drop the time part. If parsing
+            ' The time part is dropped from the date. If parsing
             ' fails, the date is left as Date's default value.
-            Me.pFechaAlta = CDate(CDate(oDR("FECHA_ALTA").ToString()).ToString("dd/MM/yyyy"))
+            Me.pFechaAlta = CDate(oDR("FECHA_ALTA").ToString()).Date
         Catch ex As Exception
             Me.pFechaAlta = Nothing
         End Try
