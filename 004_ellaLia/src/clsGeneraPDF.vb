@@ -78,6 +78,10 @@ Public Class clsGeneraPDF
         Catch ex As Exception
 
         End Try
+        Try
+            mNsOCR.Engine_Uninitialize()
+        Catch ex As Exception
+        End Try
 
     End Sub
     ''' <summary>
@@ -130,6 +134,7 @@ Public Class clsGeneraPDF
             Dim Odesktop = CreateUnoService("com.sun.star.frame.Desktop")
 
             File.WriteAllBytes(RutaFicheroExt & RutaFichero, oBytes)
+            Dim oDoc As Object = Nothing
 
             Try
 
@@ -149,7 +154,7 @@ Public Class clsGeneraPDF
                 args3(1) = MakePropertyValue("FilterData", args2)
 
 
-                Dim oDoc = Odesktop.loadComponentFromURL("file:///" + RutaFicheroExt.Replace("\", "/") + RutaFichero.Replace("\", "/"), "_blank", 0, args1)
+                oDoc = Odesktop.loadComponentFromURL("file:///" + RutaFicheroExt.Replace("\", "/") + RutaFichero.Replace("\", "/"), "_blank", 0, args1)
                 Dim nFich As String = (RutaFicheroExt & RutaFichero)
 
                 Dim nOFich As New FileInfo(nFich)
@@ -172,8 +177,8 @@ Public Class clsGeneraPDF
                 Catch ex As Exception
                     clsUtils.Logs(ex.Message, mParent.Config.Ruta)
                 End Try
-                ' The office desktop is terminated only on this success path. A failure returns
-                ' Nothing without reaching it.
+                ' The office desktop is terminated here on success. On a failure the handler
+                ' below closes the document, terminates it and deletes the temp copy.
                 Odesktop.terminate()
                 ' The caller gets the PDF/A as a Base64 string and Nothing on any failure. Both
                 ' the temp copy and the converted file are deleted first, and failed deletes are
@@ -181,6 +186,18 @@ Public Class clsGeneraPDF
                 Return Convert.ToBase64String(nPDF_A)
             Catch ex As Exception
                 clsUtils.Logs(ex.Message, mParent.Config.Ruta)
+                Try
+                    If oDoc IsNot Nothing Then oDoc.Close(True)
+                Catch
+                End Try
+                Try
+                    Odesktop.terminate()
+                Catch
+                End Try
+                Try
+                    File.Delete(RutaFicheroExt & RutaFichero)
+                Catch
+                End Try
                 Return Nothing
             End Try
 
@@ -233,11 +250,11 @@ Public Class clsGeneraPDF
     End Function
 
 
-    Public Sub Img_GetBlock(ByVal i As Integer, ByVal BlkObj As Integer)
+    Public Sub Img_GetBlock(ByVal i As Integer, ByRef BlkObj As Integer)
         mNsOCR.Img_GetBlock(mImgObj, i, BlkObj)
     End Sub
 
-    Public Sub Blk_GetRect(ByVal BlkObj As Integer, ByVal Xpos As Integer, ByVal Ypos As Integer, ByVal Width As Integer, ByVal Height As Integer)
+    Public Sub Blk_GetRect(ByVal BlkObj As Integer, ByRef Xpos As Integer, ByRef Ypos As Integer, ByRef Width As Integer, ByRef Height As Integer)
         mNsOCR.Blk_GetRect(BlkObj, Xpos, Ypos, Width, Height)
     End Sub
 
@@ -247,7 +264,7 @@ Public Class clsGeneraPDF
 
     '(display raster image)
     Public Sub Img_DrawToDC(ByVal dc As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal ww As Integer, ByVal hh As Integer)
-        mNsOCR.Img_DrawToDC(mImgObj, dc, 0, 0, ww, hh, 0)
+        mNsOCR.Img_DrawToDC(mImgObj, dc, x, y, ww, hh, 0)
     End Sub
 
     Public Function IsImgLoaded() As Boolean
@@ -380,6 +397,7 @@ Public Class clsGeneraPDF
                 nCode = mNsOCR.Img_OCR(mImgObj, 0, 255, 0)
                 If (nCode > &H70000000) Then
                     If nCode > 0 Then
+                        mNsOCR.Svr_Destroy(mSvrObj)
                         ShowError(nCode)
                         Exit Sub
                     End If
@@ -387,6 +405,7 @@ Public Class clsGeneraPDF
                 nCode = mNsOCR.Svr_AddPage(mSvrObj, mImgObj, 1)
                 If (nCode > &H70000000) Then
                     If nCode > 0 Then
+                        mNsOCR.Svr_Destroy(mSvrObj)
                         ShowError(nCode)
                         Exit Sub
                     End If
@@ -441,13 +460,6 @@ Public Class clsGeneraPDF
             cText = ShowText(True)
             ' On an OCR error the function exits and returns Nothing, the same as on an exception.
             If (nCode > &H70000000) Then ShowError(nCode) : Exit Function
-            Try
-
-                ' The engine started in the constructor is uninitialised here, on the success path
-                ' only.
-                mNsOCR.Engine_Uninitialize()
-            Catch ex As Exception
-            End Try
             ' A fixed two-second delay is added to every successful call.
             System.Threading.Thread.Sleep(2000)
             Return cText
@@ -491,10 +503,12 @@ Public Class clsGeneraPDF
             mParent.Config.CargaPropiedadesOCR()
             LoadProperties()
             nCode = mNsOCR.Img_LoadFromMemory(mImgObj, nBuf, nBuf.Length)
-            ' When bSoloTexto is True the ImageLayer option is not reset, so it keeps whatever
-            ' value the previous call left in the configuration.
+            ' When bSoloTexto is True the ImageLayer option is set to 0, so only the text layer
+            ' is written.
             If Not bSoloTexto Then
                 mNsOCR.Cfg_SetOption(mCfgObj, 0, "Saver/PDF/ImageLayer", "1")
+            Else
+                mNsOCR.Cfg_SetOption(mCfgObj, 0, "Saver/PDF/ImageLayer", "0")
             End If
 
             mNsOCR.Svr_Create(mCfgObj, 6, mSvrObj)
@@ -507,13 +521,13 @@ Public Class clsGeneraPDF
                     mNsOCR.Img_SetPage(mImgObj, i)
                 End If
                 nCode = mNsOCR.Img_OCR(mImgObj, 0, 255, 0)
-                If (nCode > &H70000000) Then ShowError(nCode) : Return Nothing
+                If (nCode > &H70000000) Then mNsOCR.Svr_Destroy(mSvrObj) : ShowError(nCode) : Return Nothing
                 nCode = mNsOCR.Svr_AddPage(mSvrObj, mImgObj, 1)
-                If (nCode > &H70000000) Then ShowError(nCode) : Return Nothing
+                If (nCode > &H70000000) Then mNsOCR.Svr_Destroy(mSvrObj) : ShowError(nCode) : Return Nothing
             Next
             Dim nBuf2() As Byte = New Byte() {}
             nCode = mNsOCR.Svr_SaveToMemory(mSvrObj, nBuf2)
-            If (nCode > &H70000000) Then ShowError(nCode) : Return Nothing
+            If (nCode > &H70000000) Then mNsOCR.Svr_Destroy(mSvrObj) : ShowError(nCode) : Return Nothing
 
 
             nBuf = Nothing
