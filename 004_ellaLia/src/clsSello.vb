@@ -148,6 +148,7 @@ Public Class clsSello
         oPic = m_oContainer.Controls.Find(m_oImage.pName, True)(0)
         m_oContainer.Controls.Remove(oPic)
         m_oImage = Nothing
+        CreaImageFondo()
     End Sub
     Public Sub ChangePosition(ByVal x As Integer, ByVal y As Integer)
         m_oImage.pPoint = New Point(x, y)
@@ -158,7 +159,9 @@ Public Class clsSello
     Public Sub CreaImageFondo()
         ' Clears the old background first so DrawToBitmap captures only the child controls, not
         ' the previous snapshot.
+        Dim oOldFondo As Object = m_oContainer.Image
         m_oContainer.Image = Nothing
+        If oOldFondo IsNot Nothing Then oOldFondo.Dispose()
         Dim bm As New Bitmap(CInt(m_oContainer.Width), CInt(m_oContainer.Height))
         m_oContainer.DrawToBitmap(bm, m_oContainer.ClientRectangle)
         m_oContainer.Image = bm
@@ -169,13 +172,13 @@ Public Class clsSello
         Dim Porcentaje As Single = 0
         ' Images that already fit in both directions keep their size.
         If nWidth > m_oContainer.Width Or nHeight > m_oContainer.Height Then
-            If nWidth > nHeight Then
+            If (m_oContainer.Width - 10) / nWidth < (m_oContainer.Height - 10) / nHeight Then
                 Porcentaje = ((m_oContainer.Width - 10) * 100) / nWidth
             Else
                 Porcentaje = ((m_oContainer.Height - 10) * 100) / nHeight
             End If
-            ' Scales both sides by the same percentage, chosen from the image's longer side so
-            ' that side fits the container minus 10 pixels. Dividing by 0.99 then adds about 1%.
+            ' Scales both sides by the same percentage, chosen from the side that needs the larger
+            ' reduction so that side fits the container minus 10 pixels. Dividing by 0.99 then adds about 1%.
             ' Example: a 400x300 image in a 200-wide container gives 47.5%, so 400*0.475/0.99 ≈
             ' 192 and 300*0.475/0.99 ≈ 144.
             m_oImage.pSize = New Size((nWidth * Porcentaje / 100) / 0.99, (nHeight * Porcentaje / 100) / 0.99)
@@ -251,10 +254,18 @@ Public Class clsSello
         Dim oLbl As Label
         ' Rebuilds everything from the model. m_oCollectionText must not be Nothing, and any
         ' controls not held in the model are lost.
+        For i As Integer = m_oContainer.Controls.Count - 1 To 0 Step -1
+            Dim oCtrl As Control = m_oContainer.Controls(i)
+            Dim oImg As Image = If(TypeOf oCtrl Is PictureBox, CType(oCtrl, PictureBox).Image, Nothing)
+            oCtrl.Dispose()
+            If oImg IsNot Nothing Then oImg.Dispose()
+        Next
         m_oContainer.Controls.Clear()
         If m_oImage IsNot Nothing Then
             Dim oBmp As New Bitmap(m_oImage.GetImage, m_oImage.GetImage.Width, m_oImage.GetImage.Height)
             Dim picImage As New PictureBox
+            picImage.Name = m_oImage.pName
+            picImage.SizeMode = PictureBoxSizeMode.StretchImage
             picImage.Image = oBmp
             picImage.Width = m_oImage.pSize.Width
             picImage.Height = m_oImage.pSize.Height
@@ -264,13 +275,16 @@ Public Class clsSello
         For x As Integer = 0 To m_oCollectionText.Count - 1
             oLbl = New Label
             Dim oObjText As clsObjTexto = GetText(x)
+            oLbl.Name = oObjText.pName
             Dim nLeft As Short = oObjText.pPoint.X
             Dim nTop As Short = oObjText.pPoint.Y
             oLbl.Text = oObjText.pText
             oLbl.Font = oObjText.pFont.FontValue
             oLbl.ForeColor = Color.FromArgb(oObjText.pColor)
             oLbl.Location = oObjText.pPoint
+            oLbl.BackColor = Color.Transparent
             m_oContainer.Controls.Add(oLbl)
+            oLbl.BringToFront()
         Next
     End Sub
     Public Function GetThumbnailSello(nWidth As Integer, nHeight As Integer) As Bitmap
@@ -304,18 +318,23 @@ Public Class clsSello
                 End Try
 
                 g.DrawImage(oImage, New System.Drawing.Rectangle(m_oImage.pPoint.X * conversion, m_oImage.pPoint.Y * conversion, m_oImage.pSize.Width * conversion, m_oImage.pSize.Height * conversion))
+                oImage.Dispose()
             End If
             For x As Integer = 0 To m_oCollectionText.Count - 1
                 Dim oObjText As clsObjTexto = GetText(x)
                 ' Font size and position are multiplied by the same factor as the canvas, so text
                 ' keeps its place relative to the picture after reduction.
-                g.DrawString(oObjText.pText, New Font(oObjText.pFont.FontValue.FontFamily, oObjText.pFont.FontValue.Size * conversion, oObjText.pFont.FontValue.Style, oObjText.pFont.FontValue.Unit), New SolidBrush(Color.FromArgb(oObjText.pColor)), New PointF(oObjText.pPoint.X * conversion, oObjText.pPoint.Y * conversion))
+                Using oFont As New Font(oObjText.pFont.FontValue.FontFamily, oObjText.pFont.FontValue.Size * conversion, oObjText.pFont.FontValue.Style, oObjText.pFont.FontValue.Unit), oBrush As New SolidBrush(Color.FromArgb(oObjText.pColor))
+                    g.DrawString(oObjText.pText, oFont, oBrush, New PointF(oObjText.pPoint.X * conversion, oObjText.pPoint.Y * conversion))
+                End Using
             Next
 
         End Using
         ' GetThumbnailImage requires an abort callback; ThumAbort always returns False, so it
         ' never cancels.
-        Return bmp.GetThumbnailImage(nWidth, nHeight, New Image.GetThumbnailImageAbort(AddressOf ThumAbort), IntPtr.Zero)
+        Dim oThumb As Image = bmp.GetThumbnailImage(nWidth, nHeight, New Image.GetThumbnailImageAbort(AddressOf ThumAbort), IntPtr.Zero)
+        bmp.Dispose()
+        Return oThumb
 
     End Function
     Private Function ThumAbort() As Boolean
@@ -332,7 +351,7 @@ Public Class clsSello
     ''' </summary>
     Public Function Serializer() As String
         Dim tw As New MemoryStream()
-        Dim xs As New XmlSerializer(Me.GetType, New Type() {GetType(clsObjTexto)})
+        Dim xs As New XmlSerializer(Me.GetType)
         xs.Serialize(tw, Me)
         tw.Position = 0
         Dim strreader As New StreamReader(tw)
