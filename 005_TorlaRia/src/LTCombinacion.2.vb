@@ -101,7 +101,7 @@ Partial Public Class LTCombinacion
                 ' Openings and closings share an index. nDelCamp only advances after a closing, so
                 ' opening 0 pairs with closing 0 when the markers alternate in document order.
                 If strProps = cNombreCampoIterativo.Substring(1, cNombreCampoIterativo.Length - 2) Then
-                    If Not FieldInicio.ContainsKey(cNombreCampoIterativo) Then FieldInicio.Add(nDelCamp.ToString, MergeField)
+                    If Not FieldInicio.ContainsKey(nDelCamp.ToString) Then FieldInicio.Add(nDelCamp.ToString, MergeField)
                 End If
                 If strProps = "/" & cNombreCampoIterativo.Substring(1, cNombreCampoIterativo.Length - 2) Then
                     If Not FieldCierre.ContainsKey("«/" & cNombreCampoIterativo.Substring(1, cNombreCampoIterativo.Length - 2) & "»") Then FieldCierre.Add(nDelCamp.ToString, MergeField)
@@ -162,7 +162,7 @@ Partial Public Class LTCombinacion
 
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Private Sub PreparaCamposEspeciales(ByRef oDocx As WordprocessingDocument, ByVal eParteDocumento As ParteDocumento, ByRef oCopyStream As MemoryStream, Optional ByVal ntipo As Int32 = 0)
@@ -227,9 +227,9 @@ Partial Public Class LTCombinacion
                 ' the whole step is skipped.
                 CType(MergeField.Parent.Parent, Paragraph).AppendChild(Of Run)(New Run(New Text("##REMPLAZOESPECIAL##")))
                 MergeField.Parent.Remove()
-                oDocx.MainDocumentPart.Document.Save()
+                ObtenParte(oDocx, eParteDocumento, ntipo).RootElement.Save()
                 Dim strNewHeaderContentBis As String
-                Dim sr As Stream = oDocx.MainDocumentPart.GetStream()
+                Dim sr As Stream = ObtenParte(oDocx, eParteDocumento, ntipo).GetStream()
                 strNewHeaderContentBis = ""
                 Using clsStreamReader As New System.IO.StreamReader(sr)
                     strNewHeaderContentBis = clsStreamReader.ReadToEnd() 'Read all data
@@ -241,10 +241,10 @@ Partial Public Class LTCombinacion
                 strNewHeaderContentBis = strNewHeaderContentBis.Replace("##REMPLAZOESPECIAL##", strMinuta)
 
                 oDocx = WordprocessingDocument.Open(oCopyStream, True)
-                Using clsStreamWriter As New StreamWriter(oDocx.MainDocumentPart.GetStream(System.IO.FileMode.Create))
+                Using clsStreamWriter As New StreamWriter(ObtenParte(oDocx, eParteDocumento, ntipo).GetStream(System.IO.FileMode.Create))
                     clsStreamWriter.Write(strNewHeaderContentBis)
                 End Using
-                oDocx.MainDocumentPart.Document.Save()
+                ObtenParte(oDocx, eParteDocumento, ntipo).RootElement.Save()
 
             End If
 
@@ -306,13 +306,13 @@ Partial Public Class LTCombinacion
                 ' tree.
                 Select Case eParteDocumento
                     Case ParteDocumento.Header
-                        MergeField = oDocx.MainDocumentPart.HeaderParts.First.RootElement.Descendants(Of SimpleField)().First
+                        MergeField = oDocx.MainDocumentPart.HeaderParts(ntipo).RootElement.Descendants(Of SimpleField)().First
 
                     Case ParteDocumento.Documento
                         MergeField = oDocx.MainDocumentPart.Document.Descendants(Of SimpleField)().First
 
                     Case ParteDocumento.Footer
-                        MergeField = oDocx.MainDocumentPart.FooterParts.First.RootElement.Descendants(Of SimpleField)().First
+                        MergeField = oDocx.MainDocumentPart.FooterParts(ntipo).RootElement.Descendants(Of SimpleField)().First
 
                     Case Else
                         MergeField = oDocx.MainDocumentPart.Document.Descendants(Of SimpleField)().First
@@ -323,4 +323,14 @@ Partial Public Class LTCombinacion
 
         End Try
     End Sub
+    Private Function ObtenParte(ByVal oDocx As WordprocessingDocument, ByVal eParteDocumento As ParteDocumento, ByVal ntipo As Int32) As OpenXmlPart
+        Select Case eParteDocumento
+            Case ParteDocumento.Header
+                Return oDocx.MainDocumentPart.HeaderParts(ntipo)
+            Case ParteDocumento.Footer
+                Return oDocx.MainDocumentPart.FooterParts(ntipo)
+            Case Else
+                Return oDocx.MainDocumentPart
+        End Select
+    End Function
 End Class
