@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.IO
+Imports System.Linq
 Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
 Imports DocumentFormat.OpenXml.Wordprocessing
@@ -19,13 +20,13 @@ Partial Public Class LTCombinacion
             Select Case eParteDocumento
                 Case ParteDocumento.Header
                     objDoc = oDocx.MainDocumentPart.HeaderParts(ntipo).RootElement
-                    lastElement = oDocx.MainDocumentPart.HeaderParts(ntipo).RootElement.Descendants.First
+                    lastElement = oDocx.MainDocumentPart.HeaderParts(ntipo).RootElement.Descendants.Last
                 Case ParteDocumento.Documento
                     objDoc = oDocx.MainDocumentPart.Document
                     lastElement = oDocx.MainDocumentPart.Document.Descendants.Last
                 Case ParteDocumento.Footer
                     objDoc = oDocx.MainDocumentPart.FooterParts(ntipo).RootElement
-                    lastElement = oDocx.MainDocumentPart.FooterParts(ntipo).RootElement.Descendants.First
+                    lastElement = oDocx.MainDocumentPart.FooterParts(ntipo).RootElement.Descendants.Last
                 Case Else
                     objDoc = oDocx.MainDocumentPart.Document
                     lastElement = oDocx.MainDocumentPart.Document.Descendants.Last
@@ -48,11 +49,11 @@ Partial Public Class LTCombinacion
                             eltTexto = el.InnerText
                             oEl.Add("0", el)
                         ElseIf bContinuar And el.InnerText <> "»" Then
-                            ' Parent nodes and their children repeat the same text, so text
-                            ' already collected is not appended again. Nodes with empty text add
+                            ' Parent nodes and their children repeat the same text, so only
+                            ' text nodes are appended. Nodes with empty text add
                             ' nothing but are still removed. Example: «, Nombre, » becomes
                             ' "«Nombre»".
-                            If Not eltTexto.Contains(el.InnerText) Then
+                            If TypeOf el Is DocumentFormat.OpenXml.Wordprocessing.Text Then
                                 eltTexto = eltTexto & el.InnerText
                             End If
 
@@ -66,7 +67,7 @@ Partial Public Class LTCombinacion
                             eltTexto = eltTexto & el.InnerText
                             Dim fmt As String = String.Empty
                             'Buscamos el formato para conservarlo
-                            For Each r As DocumentFormat.OpenXml.Wordprocessing.RunProperties In objDoc.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.RunProperties)
+                            For Each r As DocumentFormat.OpenXml.Wordprocessing.RunProperties In oEl("0").Parent.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.RunProperties)
                                 fmt = r.OuterXml
                                 Exit For
                             Next
@@ -158,9 +159,8 @@ Partial Public Class LTCombinacion
                 fldnombre = fldnombre.Replace("[", "#@#")
                 fldnombre = fldnombre.Replace("]", "@#@")
 
-                ' Replaces the parent's second child, so the parent needs at least two children or
-                ' the outer Catch stops all later fields.
-                fld.Parent.ReplaceChild(Of OpenXmlElement)(New DocumentFormat.OpenXml.Wordprocessing.Text(fldnombre), fld.Parent.ChildElements.Item(1))
+                ' Replaces the field code itself with the field name text.
+                fld.Parent.ReplaceChild(Of OpenXmlElement)(New DocumentFormat.OpenXml.Wordprocessing.Text(fldnombre), fld)
                 Select Case eParteDocumento
                     Case ParteDocumento.Header
                         ' Saved after every field, so each change already done is kept even if a
@@ -192,7 +192,7 @@ Partial Public Class LTCombinacion
             '(los nuevos de la plantilla actualizada o el "noMacro" de los hitos anteriores)
             'eliminando el texto o los elementos macrobutton oportunos (los bordes y demás datos BrowseCode)
             'de modo que nos quedamos sólo con nuestros pedacitos OK (Mi NoMacro [Nombre])
-            For Each el As Object In oDocx.MainDocumentPart.HeaderParts(n).Header.Descendants
+            For Each el As Object In oDocx.MainDocumentPart.HeaderParts(n).Header.Descendants().ToList()
                 ' el is Object under Option Strict Off, so Text and Parent are bound at run time.
                 If TypeOf el Is FieldCode Then
                     Dim field_nombre As String = CStr(GetFieldName(CType(el, FieldCode)))
@@ -256,7 +256,7 @@ Partial Public Class LTCombinacion
 
                 Dim objDocT As Object
                 objDocT = oDocx.MainDocumentPart.HeaderParts(n).RootElement
-                oEl1 = oDocx.MainDocumentPart.HeaderParts(n).RootElement.Descendants.First
+                oEl1 = oDocx.MainDocumentPart.HeaderParts(n).RootElement.Descendants.Last
                 Dim bContinuar As Boolean = True
                 While bContinuar
 
@@ -274,7 +274,7 @@ Partial Public Class LTCombinacion
                                 eltTexto = el.InnerText
                                 campos.Add("0", el)
                             ElseIf bContinuar And el.InnerText <> "»" Then
-                                If Not eltTexto.Contains(el.InnerText) Then eltTexto = eltTexto & el.InnerText
+                                If TypeOf el Is DocumentFormat.OpenXml.Wordprocessing.Text Then eltTexto = eltTexto & el.InnerText
                                 campos.Add(campos.Count.ToString, el)
                             End If
 
@@ -289,8 +289,9 @@ Partial Public Class LTCombinacion
 
                                 'Crear el nuevo texto con todos los valores
                                 oPadre1 = campos("0").Parent.Parent  'No necesita UPCAST
-                                ' The collected nodes are removed for every field found. Only the
-                                ' two letterhead names get a marker run in their place.
+                                ' The collected nodes are removed for every field found. The two
+                                ' letterhead names get a marker run in their place; any other
+                                ' field gets a run with its merged text.
                                 For Each elDel As OpenXmlElement In campos.Values
                                     elDel.Remove()
                                 Next
@@ -310,8 +311,14 @@ Partial Public Class LTCombinacion
                                     campos.Clear()
                                 End If
 
+                                If eltTexto <> "" Then
+                                    oPadre1.ReplaceChild(Of OpenXmlElement)(New Run(New DocumentFormat.OpenXml.Wordprocessing.Text(eltTexto)), el)
+                                    eltTexto = ""
+                                    campos.Clear()
+                                End If
+
                             End If
-                            ' The stop marker is the first descendant of the header.
+                            ' The stop marker is the last descendant of the header.
                             If el Is oEl1 Then
                                 bContinuar = False
                             End If
