@@ -113,10 +113,14 @@ Partial Public Class LTCombinacion
                                     ValorDateCampoSecuencia = DateTime.Parse(CStr(objValor))
                                     objValor = ValorDateCampoSecuencia.ToString(lCampoCombinacion.Formato)
                                 Else
-                                    objValor = String.Format(objValor, lCampoCombinacion.Formato)
+                                    If TypeOf objValor Is IFormattable Then
+                                        objValor = DirectCast(objValor, IFormattable).ToString(lCampoCombinacion.Formato, Nothing)
+                                    Else
+                                        objValor = CStr(objValor)
+                                    End If
                                 End If
                             Catch ex As Exception
-                                objValor = String.Format(objValor, lCampoCombinacion.Formato)
+                                objValor = CStr(objValor)
                             End Try
 
                     End Select
