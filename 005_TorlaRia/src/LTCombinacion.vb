@@ -37,6 +37,7 @@ Partial Public Class LTCombinacion
                 ' j is moved past the current placeholder before the value is looked up. If
                 ' GetValorCampo throws, the next pass still starts after this field.
                 j = InStr(i, sTextoCombinado, FinCampo)
+                If j = 0 Then GoTo Final
                 If i > 0 And j > 0 Then
                     cm = Mid(sTextoCombinado, i, j - i + InicioCampo.Length)
                 Else
@@ -111,7 +112,7 @@ Final:
             End If
 
         Catch ex As Exception
-
+            Documentos(IdDocumento).Errores.Add(ex.Message)
         End Try
 
 
@@ -129,7 +130,9 @@ Final:
             PreparaCamposEspeciales(oPrincipalDocx, ParteDocumento.Documento, oCopyStream, 0)
         End If
         If oPrincipalDocx.MainDocumentPart.FooterParts.Count > 0 Then
-            PreparaCamposEspeciales(oPrincipalDocx, ParteDocumento.Footer, oCopyStream, 0)
+            For i = 0 To oPrincipalDocx.MainDocumentPart.FooterParts.Count - 1
+                PreparaCamposEspeciales(oPrincipalDocx, ParteDocumento.Footer, oCopyStream, i)
+            Next
         End If
 
         Try
@@ -259,6 +262,8 @@ Final:
                     Using sr As New StreamReader(oPrincipalDocx.MainDocumentPart.GetStream())
                         docText = sr.ReadToEnd()
                     End Using
+
+                    oPrincipalDocx.Close()
 
                     ' The error markup is placed as the first child of the body. This only happens
                     ' if the tag appears exactly as "<w:body>", with no attributes.
@@ -391,6 +396,7 @@ Final:
             Else
                 oPadre = oPadre.NextSibling
             End If
+            If oPadre Is Nothing Then Return New List(Of FieldChar)()
             listaEncontrado = oPadre.Descendants(Of DocumentFormat.OpenXml.Wordprocessing.FieldChar)()
             For Each oFc As FieldChar In listaEncontrado
                 ' The type is compared in upper case, so "begin" matches the enumeration however
@@ -481,7 +487,7 @@ Final:
             Next
 
         Catch ex As Exception
-
+            Documentos(IdDocumento).Errores.Add(ex.Message)
         End Try
 
         ' Only the main document is saved here, even when a header or footer was processed.

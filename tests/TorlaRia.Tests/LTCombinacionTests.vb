@@ -44,6 +44,13 @@ Public Class LTCombinacionTests
         Assert.Equal({"Ana & Cía" & vbNewLine & "Luis"}, doc.DocCombinados)
     End Sub
 
+    <Fact>
+    Public Sub CombinaTextoConUnCampoSinCerrar()
+        Dim doc As New LTDocCombinacion(LTDocCombinacion.enumTiposDocumento.Text, "«NOMBRE» «NOMBRE")
+        Assert.True(Task.Run(Sub() Combinacion(doc)).Wait(30000))
+        Assert.Equal("Ana & Cía «NOMBRE", doc.DocCombinados(0))
+    End Sub
+
     Private Function Campo(nombre As String) As W.Paragraph
         Return New W.Paragraph(New W.SimpleField(New W.Run(New W.Text("«" & nombre & "»"))) With {.Instruction = " MERGEFIELD " & nombre & " "})
     End Function
