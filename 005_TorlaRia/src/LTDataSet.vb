@@ -139,12 +139,12 @@ Public Class LTDataSet
             Try
                 da.Fill(ds, mTabla)
             Catch ex As OleDbException
-                ' Only for this error code, and only with a caller connection, the connection is
-                ' closed, reopened and the fill retried once. Any other error, or a second
-                ' failure, propagates.
+                ' Only for this error code, and only with a caller connection and no transaction,
+                ' the connection is closed, reopened and the fill retried once. Any other error, or
+                ' a second failure, propagates.
                 Select Case ex.ErrorCode
                     Case -2147467259
-                        If Not mCnn Is Nothing Then
+                        If Not mCnn Is Nothing AndAlso mTransaction Is Nothing Then
                             mCnn.Close()
                             mCnn.Open()
                             'Intentamos cargar el dataset
@@ -168,9 +168,9 @@ Public Class LTDataSet
         Dim nomtabla As String = ""
         nomtabla = mSQL.Trim(" ")
         nomtabla = nomtabla.Trim(";")
-        ' When a UNION query contains the SELECT * FROM ( wrapper, the wrapper and its closing
+        ' When a UNION query starts with the SELECT * FROM ( wrapper, the wrapper and its closing
         ' parenthesis are cut and the final ORDER BY is kept, so the union runs unwrapped.
-        If nomtabla.IndexOf("UNION") > 0 AndAlso nomtabla.IndexOf("SELECT * FROM (") > 0 Then
+        If nomtabla.IndexOf("UNION") > 0 AndAlso nomtabla.IndexOf("SELECT * FROM (") = 0 Then
             nomtabla = nomtabla.Substring(15)
             nomtabla = nomtabla.Substring(0, nomtabla.LastIndexOf(")")) & nomtabla.Substring(nomtabla.LastIndexOf("ORDER BY"))
         End If
@@ -192,7 +192,7 @@ Public Class LTDataSet
             Catch ex As OleDbException
                 Select Case ex.ErrorCode
                     Case -2147467259
-                        If Not mCnn Is Nothing Then
+                        If Not mCnn Is Nothing AndAlso mTransaction Is Nothing Then
                             mCnn.Close()
                             mCnn.Open()
                             'Intentamos cargar el dataset
@@ -262,7 +262,7 @@ Public Class LTDataSet
             Catch ex As OleDbException
                 Select Case ex.ErrorCode
                     Case -2147467259
-                        If Not mCnn Is Nothing Then
+                        If Not mCnn Is Nothing AndAlso mTransaction Is Nothing Then
                             mCnn.Close()
                             mCnn.Open()
                             'Intentamos cargar el dataset
