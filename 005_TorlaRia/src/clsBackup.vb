@@ -35,17 +35,20 @@ Public Class clsBackup
         Dim cnRA As New OleDb.OleDbConnection(mConnectionString)
 
 
-        cnRA.Open()
+        Try
+            cnRA.Open()
 
-        Dim cmdRA As New OleDb.OleDbCommand
+            Dim cmdRA As New OleDb.OleDbCommand
 
-        cmdRA.Connection = cnRA
-        cmdRA.CommandType = CommandType.StoredProcedure
-        cmdRA.CommandText = "Backup_DB"
-        blId = cmdRA.ExecuteScalar
-        cmdRA.Dispose()
+            cmdRA.Connection = cnRA
+            cmdRA.CommandType = CommandType.StoredProcedure
+            cmdRA.CommandText = "Backup_DB"
+            blId = cmdRA.ExecuteScalar
+            cmdRA.Dispose()
 
-        cnRA.Close()
+        Finally
+            cnRA.Close()
+        End Try
         cnRA = Nothing
 
 
@@ -60,17 +63,20 @@ Public Class clsBackup
         Dim cnRA As New OleDb.OleDbConnection(mConnectionString)
 
 
-        cnRA.Open()
+        Try
+            cnRA.Open()
 
-        Dim cmdRA As New OleDb.OleDbCommand
+            Dim cmdRA As New OleDb.OleDbCommand
 
-        cmdRA.Connection = cnRA
-        cmdRA.CommandType = CommandType.StoredProcedure
-        cmdRA.CommandText = "Backup_Folder"
-        blId = cmdRA.ExecuteScalar
-        cmdRA.Dispose()
+            cmdRA.Connection = cnRA
+            cmdRA.CommandType = CommandType.StoredProcedure
+            cmdRA.CommandText = "Backup_Folder"
+            blId = cmdRA.ExecuteScalar
+            cmdRA.Dispose()
 
-        cnRA.Close()
+        Finally
+            cnRA.Close()
+        End Try
         cnRA = Nothing
 
 
@@ -90,17 +96,20 @@ Public Class clsBackup
         Dim cnRA As New OleDb.OleDbConnection(mConnectionString)
 
 
-        cnRA.Open()
+        Try
+            cnRA.Open()
 
-        Dim cmdRA As New OleDb.OleDbCommand
+            Dim cmdRA As New OleDb.OleDbCommand
 
-        cmdRA.Connection = cnRA
-        cmdRA.CommandType = CommandType.StoredProcedure
-        cmdRA.CommandText = "Backup_Clean"
-        blId = cmdRA.ExecuteScalar
-        cmdRA.Dispose()
+            cmdRA.Connection = cnRA
+            cmdRA.CommandType = CommandType.StoredProcedure
+            cmdRA.CommandText = "Backup_Clean"
+            blId = cmdRA.ExecuteScalar
+            cmdRA.Dispose()
 
-        cnRA.Close()
+        Finally
+            cnRA.Close()
+        End Try
         cnRA = Nothing
 
 
