@@ -14,10 +14,13 @@ Public Class clsEventLog
         End If
 
         EventLog.BeginInit()
-        EventLog.WriteEntry(p_strMensaje, p_EventLogType)
-        EventLog.EndInit()
-        EventLog.Close()
-        EventLog.Dispose()
+        Try
+            EventLog.WriteEntry(p_strMensaje, p_EventLogType)
+            EventLog.EndInit()
+        Finally
+            EventLog.Close()
+            EventLog.Dispose()
+        End Try
 
     End Sub
 
