@@ -29,6 +29,9 @@ Public Class clsLTLog
         ' Any folder or file error is swallowed, so creating a logger never throws.
         Try
             GetAppDataPath()
+            If String.IsNullOrEmpty(mRutaBaseLog) Then
+                Return
+            End If
             ' One file per application per calendar year, e.g. Data\Logs\<year>\App.log.
             mFicheroTrabajo = mRutaBaseLog & "\" & Now.Year & "\" & nAplicacion & ".log"
             If Not Directory.Exists(mRutaBaseLog & "\" & Now.Year) Then
