@@ -72,7 +72,8 @@ Public Class clsSeparadores
     ''' </summary>
     <ComRegisterFunction()>
     Public Shared Sub RegisterFunction(ByVal type As Type)
-        Registry.ClassesRoot.CreateSubKey(GetSubKeyName(type))
+        Using oKey As RegistryKey = Registry.ClassesRoot.CreateSubKey(GetSubKeyName(type))
+        End Using
     End Sub 'RegisterFunction
 
     <ComUnregisterFunction()>
