@@ -292,13 +292,11 @@ Public Class clsSello
         Dim newWidth As Integer
         Dim conversion As Integer
         conversion = 10
-        ' The names are swapped: newHeight holds the width. Bitmap(newHeight, newWidth) therefore
-        ' gets the right shape. Example: a 150x100 thumbnail is drawn on a 1500x1000 canvas, then
-        ' reduced.
-        newHeight = nWidth * conversion
-        newWidth = nHeight * conversion
+        ' Example: a 150x100 thumbnail is drawn on a 1500x1000 canvas, then reduced.
+        newWidth = nWidth * conversion
+        newHeight = nHeight * conversion
 
-        Dim bmp = New Bitmap(newHeight, newWidth)
+        Dim bmp = New Bitmap(newWidth, newHeight)
         Using g = Graphics.FromImage(bmp)
 
             If pTransparent = True Then
