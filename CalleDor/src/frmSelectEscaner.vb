@@ -315,7 +315,7 @@ Public Class frmSelectEscaner
 
         Ocupado("Escaneando ....")
         Dim img As System.Drawing.Image
-        Dim iXres, iYres, iWidth, iHeight, ErrCode As Long
+        Dim iWidth, iHeight, iDepth, iPixelType, hDib As Long
         Dim lHan As Long
 
         Dim bRes As Boolean = False
@@ -356,23 +356,23 @@ Public Class frmSelectEscaner
             End If
             Do
                 'Establece el dispositivo twain active en el handle del form y traslada la imagen.
-                ErrCode = EZTwain.TWAIN_Acquire(Me.Handle)
-                If ErrCode = 0 Then
+                hDib = EZTwain.TWAIN_Acquire(Me.Handle)
+                If hDib = 0 Then
                     Exit Do
                 End If
-                iXres = EZTwain.DIB_Width(CInt(ErrCode))
-                iYres = EZTwain.DIB_Height(CInt(ErrCode))
-                iWidth = EZTwain.DIB_Depth(CInt(ErrCode))
-                iHeight = EZTwain.DIB_PixelType(CInt(ErrCode))
-                EZTwain.DIB_XResolution(CInt(ErrCode))
-                EZTwain.DIB_YResolution(CInt(ErrCode))
+                iWidth = EZTwain.DIB_Width(CInt(hDib))
+                iHeight = EZTwain.DIB_Height(CInt(hDib))
+                iDepth = EZTwain.DIB_Depth(CInt(hDib))
+                iPixelType = EZTwain.DIB_PixelType(CInt(hDib))
+                EZTwain.DIB_XResolution(CInt(hDib))
+                EZTwain.DIB_YResolution(CInt(hDib))
 
                 If Not bOCR Then
-                    bRes = EZTwain.TWAIN_DibWritePage(CInt(ErrCode))
+                    bRes = EZTwain.TWAIN_DibWritePage(CInt(hDib))
                 Else
                     ' A copy is converted, so the original DIB can be freed at the end of each
                     ' pass and the copy freed separately.
-                    Dim DibTemp As Long = EZTwain.DIB_Copy(CInt(ErrCode))
+                    Dim DibTemp As Long = EZTwain.DIB_Copy(CInt(hDib))
                     Dim ImgB = EZTwain.DIB_ToPicture(CInt(DibTemp))
                     img = Image.FromHbitmap(New IntPtr(ImgB.Handle))
 
@@ -397,17 +397,17 @@ Public Class frmSelectEscaner
                 End If
 
                 If resp <> 0 Then
-                    EZTwain.DIB_Free(CInt(ErrCode))
+                    EZTwain.DIB_Free(CInt(hDib))
                     Exit Do
                 End If
 
                 ' The user is asked only when no feeder is selected or autoscan was not accepted.
                 ' With an active feeder the loop continues on its own.
                 If (Not (EZTwain.TWAIN_IsFeederSelected = 1) Or Not bUsarFeeder) AndAlso MsgBox(My.Resources.resSelectEscanerMsgBox3, MsgBoxStyle.YesNo + MsgBoxStyle.Question) <> MsgBoxResult.Yes Then
-                    EZTwain.DIB_Free(CInt(ErrCode))
+                    EZTwain.DIB_Free(CInt(hDib))
                     Exit Do
                 End If
-                EZTwain.DIB_Free(CInt(ErrCode))
+                EZTwain.DIB_Free(CInt(hDib))
             Loop While (EZTwain.TWAIN_State > 5 Or Not (EZTwain.TWAIN_IsFeederSelected = 1) Or Not bUsarFeeder)
             If Not bOCR Then
                 Dim respFin As Long = EZTwain.TWAIN_EndMultipageFile()
