@@ -589,7 +589,7 @@ Handles LTTextbox.KeyPress
                     If sender.text.ToString.Contains(",") And sender.text.tostring.indexof(",") < txtBox.SelectionStart Then
                         Dim Longitud As Integer
                         Cadena = sender.text.ToString.Split(",")
-                        Longitud = CType(Cadena(1).ToString.Length, Integer)
+                        Longitud = Cadena(1).ToString.Length
                         If Longitud = mDecimales And TextBoxSelectionLength = 0 Then
                             e.KeyChar = ""
                             Exit Sub
@@ -727,22 +727,22 @@ Handles LTTextbox.KeyDown
         Try
             Dim args As EventArgs
             ''  Cuidado Con el Selection.  No contempla efecto espejo'
-            If CType(e.KeyCode = Keys.Delete, Boolean) And EsTipoNumerico() Then
+            If e.KeyCode = Keys.Delete And EsTipoNumerico() Then
                 ' Delete with the caret on the comma removes the comma and every decimal after it.
                 ' Example: "12,34" with the caret at 2 gives "12".
                 If Me.LTTextbox.Text.Contains(",") Then
-                    If sender.SelectionStart < Me.LTTextbox.TextLength AndAlso CType(Me.LTTextbox.Text.Chars(sender.SelectionStart) = ",", Boolean) = True Then
+                    If sender.SelectionStart < Me.LTTextbox.TextLength AndAlso Me.LTTextbox.Text.Chars(sender.SelectionStart) = "," Then
                         Me.LTTextbox.Text = Me.LTTextbox.Text.Remove(sender.SelectionStart, sender.text.ToString.Length - sender.SelectionStart)
                         Me.LTTextbox.SelectionStart = Me.LTTextbox.TextLength
                         e.Handled = True
                     End If
                 End If
             End If
-            If CType(e.KeyCode = Keys.Back, Boolean) And EsTipoNumerico() Then
-                If CType(sender.selectionstart > 0, Boolean) = True Then
+            If e.KeyCode = Keys.Back And EsTipoNumerico() Then
+                If sender.selectionstart > 0 Then
                     ' Backspace right after the comma removes the decimal digits that follow the
                     ' caret.
-                    If CType(Me.LTTextbox.Text.Chars(sender.SelectionStart - 1) = ",", Boolean) = True Then
+                    If Me.LTTextbox.Text.Chars(sender.SelectionStart - 1) = "," Then
                         Me.LTTextbox.Text = Me.LTTextbox.Text.Remove(sender.SelectionStart, sender.text.ToString.Length - sender.SelectionStart)
                         Me.LTTextbox.SelectionStart = Me.LTTextbox.TextLength
                         e.Handled = True
@@ -773,7 +773,7 @@ Handles LTTextbox.KeyDown
             Handles MyBase.Enter
         ' Spaces added by the NIF and IBAN formatting are removed on entry, so the user edits the
         ' bare value.
-        If CType(mTipoDato = enumTipoDato.NIF Or mTipoDato = enumTipoDato.IBAN, Boolean) = True Then
+        If mTipoDato = enumTipoDato.NIF Or mTipoDato = enumTipoDato.IBAN Then
             If Not Me.LTTextbox.Text = "" Then
                 Me.LTTextbox.Text = Me.LTTextbox.Text.Replace(" ", "")
             End If
