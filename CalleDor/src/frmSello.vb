@@ -975,11 +975,11 @@ Public Class frmSello
 
             'Cargamos el serializer.
             Dim cNameFichero As String = m_cRutaSellos & "Predeterminado.xml"
-            Dim oSello As New ellaLia.clsSello
+            Dim oSello As ellaLia.clsSello
             Dim cSerializer As String = ""
-            Dim FileWrite As New StreamReader(cNameFichero)
-            cSerializer = FileWrite.ReadToEnd
-            FileWrite.Close()
+            Dim FileRead As New StreamReader(cNameFichero)
+            cSerializer = FileRead.ReadToEnd
+            FileRead.Close()
             oSello = ellaLia.clsSello.Deserializer(cSerializer)
             Me.pSelloPred = oSello.pNameSello
 
@@ -1007,10 +1007,10 @@ Public Class frmSello
             ' .xml placed directly in it.
             Dim cNameFichero As String = m_cRutaSellos & cNameSello & ".xml"
             Dim cSerializer As String = ""
-            Dim FileWrite As New StreamReader(cNameFichero)
-            cSerializer = FileWrite.ReadToEnd
+            Dim FileRead As New StreamReader(cNameFichero)
+            cSerializer = FileRead.ReadToEnd
 
-            FileWrite.Close()
+            FileRead.Close()
 
             mclsSello = ellaLia.clsSello.Deserializer(cSerializer)
 

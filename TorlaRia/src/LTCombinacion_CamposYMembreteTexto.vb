@@ -77,8 +77,7 @@ Partial Public Class LTCombinacion
                                 ' gets a copy of those properties.
                                 run.Append(New DocumentFormat.OpenXml.Wordprocessing.RunProperties(fmt))
                             End If
-                            Dim txt As New DocumentFormat.OpenXml.Wordprocessing.Text
-                            txt = New DocumentFormat.OpenXml.Wordprocessing.Text(eltTexto)
+                            Dim txt As New DocumentFormat.OpenXml.Wordprocessing.Text(eltTexto)
                             run.Append(txt)
 
                             'Crear el nuevo texto con todos los valores
@@ -231,8 +230,7 @@ Partial Public Class LTCombinacion
                     If Not String.IsNullOrEmpty(field_nombre) Then 'puede que ya lo hayamos eliminado
                         'creamos el elemento a reemplazar con el campo que queremos
                         Dim r As New Run()
-                        Dim t As New DocumentFormat.OpenXml.Wordprocessing.Text()
-                        t = New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##")
+                        Dim t As New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##")
 
                         r.Append(t)
 
@@ -282,8 +280,7 @@ Partial Public Class LTCombinacion
                                 eltTexto = eltTexto & el.InnerText
 
                                 Dim r As New Run()
-                                Dim t As New DocumentFormat.OpenXml.Wordprocessing.Text()
-                                t = New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##")
+                                Dim t As New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##")
 
                                 r.Append(t)
 

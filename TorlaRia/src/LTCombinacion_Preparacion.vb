@@ -295,8 +295,7 @@ Partial Public Class LTCombinacion
                     If Not String.IsNullOrEmpty(RunProperties) Then
                         fieldRun.Append(New RunProperties(RunProperties))
                     End If
-                    Dim fieldText As New Text()
-                    fieldText = New Text("«" & CampoCierre & "»")
+                    Dim fieldText As New Text("«" & CampoCierre & "»")
                     fieldRun.Append(fieldText)
 
                     MergeField.Parent.ReplaceChild(fieldRun, MergeField)
