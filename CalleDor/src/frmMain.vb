@@ -316,7 +316,11 @@ Public Class frmMain
         End If
         Dim cHash As String
         ' This is the same name-to-version conversion as in ComprobarUpdate; keep the two in step.
-        cHash = oClientSoap.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cFileNameDownload.ToUpper.Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
+        Try
+            cHash = oClientSoap.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cFileNameDownload.ToUpper.Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
+        Finally
+            CerrarCliente(oClientSoap)
+        End Try
 
         Dim oHash As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create
         Dim bHaVerify = oUpdate.VerifyHash(oHash, cFileNameDownload, cHash)
