@@ -376,71 +376,69 @@ Public Class frmMain
         Dim oEndpoint As New System.ServiceModel.EndpointAddress(cUrlServer)
         Dim oClientSoap As New WSLTAdminUpdates.UpdatesClient(oBindingSoap, oEndpoint)
         Try
+            Dim oUpdate = mApplicartionDlg.mApplication.newUpdates()
+            Dim cFileNameDownload = oUpdate.ComprobateDownloadedUpdate(cVersion)
+            If cFileNameDownload = "" Then
+                Dim aNewVersion As String() = oClientSoap.ComprobarUpdate(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cVersion)
+                ' Element 4 holds the new version and is empty when there is none. The array must have
+                ' at least five elements or this line throws.
+                If aNewVersion(4) <> "" Then 'Si hay nueva versión
 
-        Dim oUpdate = mApplicartionDlg.mApplication.newUpdates()
-        Dim cFileNameDownload = oUpdate.ComprobateDownloadedUpdate(cVersion)
-        If cFileNameDownload = "" Then
-            Dim aNewVersion As String() = oClientSoap.ComprobarUpdate(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cVersion)
-            ' Element 4 holds the new version and is empty when there is none. The array must have
-            ' at least five elements or this line throws.
-            If aNewVersion(4) <> "" Then 'Si hay nueva versión
-
-                If MsgBox(My.Resources.resMainMsgBox2, MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Resources.resMainTitleMsgBox2) = MsgBoxResult.Yes Then
-                    ' ComprobarUpdate also runs from UpdateDoWork on a worker thread. This flag
-                    ' switches off cross-thread checks for every control, not just this form.
-                    CheckForIllegalCrossThreadCalls = False
-                    Dim oQuery As New frmDescargaUpdate(aNewVersion)
-                    oQuery.pApplication = mApplicartionDlg.mApplication
-                    oQuery.Show(Me)
-                End If
-            End If
-        Else
-            Dim cHash As String
-            cHash = oClientSoap.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cFileNameDownload.ToUpper.Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
-
-            Dim oHash As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create
-            Dim bHaVerify = oUpdate.VerifyHash(oHash, cFileNameDownload, cHash)
-            If bHaVerify = False Then
-                Try
-                    MsgBox("Se encontro un error en el archivo de actualización del programa se volverá a descargar el actualizador.", MsgBoxStyle.Exclamation, "Aviso actualización")
-                    IO.File.Delete(mApplicartionDlg.pRuta & "Updates\" & cFileNameDownload)
-
-                    ' Starts the whole check over now that the bad file has been deleted.
-                    ComprobarUpdate()
-                Catch ex As Exception
-                    MsgBox("Se encontro un error en el archivo de actualización del programa y no se puedo eliminar automaticamente para realizar la descarga nuevamente.", MsgBoxStyle.Critical, "Error actualización")
-                End Try
-
-                Exit Sub
-            End If
-
-
-            If oUpdate.FileExistVersion(cFileNameDownload) = True Then
-                ' In WCF mode nothing is asked; the pending update is only flagged.
-                If mApplicartionDlg.pWcfServer Then
-                    mApplicartionDlg.pPendienteActualizar = True
-
-                Else
-                    If MsgBox(My.Resources.resMainMsgBox3, MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Resources.resMainTitleMsgBox2) = MsgBoxResult.Yes Then
-                        Dim cRuta As String
-
-                        cRuta = mApplicartionDlg.mApplication.Config.RutaUpdates & cFileNameDownload
-                        Try
-                            Process.Start(cRuta)
-                        Catch ex As Exception
-                            Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
-
-                        End Try
-                        Me.Close()
-                        Exit Sub
+                    If MsgBox(My.Resources.resMainMsgBox2, MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Resources.resMainTitleMsgBox2) = MsgBoxResult.Yes Then
+                        ' ComprobarUpdate also runs from UpdateDoWork on a worker thread. This flag
+                        ' switches off cross-thread checks for every control, not just this form.
+                        CheckForIllegalCrossThreadCalls = False
+                        Dim oQuery As New frmDescargaUpdate(aNewVersion)
+                        oQuery.pApplication = mApplicartionDlg.mApplication
+                        oQuery.Show(Me)
                     End If
                 End If
             Else
-                ' When there is no update file on disk, any pending flag is cleared.
-                mApplicartionDlg.pPendienteActualizar = False
-            End If
-        End If
+                Dim cHash As String
+                cHash = oClientSoap.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cFileNameDownload.ToUpper.Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
 
+                Dim oHash As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create
+                Dim bHaVerify = oUpdate.VerifyHash(oHash, cFileNameDownload, cHash)
+                If bHaVerify = False Then
+                    Try
+                        MsgBox("Se encontro un error en el archivo de actualización del programa se volverá a descargar el actualizador.", MsgBoxStyle.Exclamation, "Aviso actualización")
+                        IO.File.Delete(mApplicartionDlg.pRuta & "Updates\" & cFileNameDownload)
+
+                        ' Starts the whole check over now that the bad file has been deleted.
+                        ComprobarUpdate()
+                    Catch ex As Exception
+                        MsgBox("Se encontro un error en el archivo de actualización del programa y no se puedo eliminar automaticamente para realizar la descarga nuevamente.", MsgBoxStyle.Critical, "Error actualización")
+                    End Try
+
+                    Exit Sub
+                End If
+
+
+                If oUpdate.FileExistVersion(cFileNameDownload) = True Then
+                    ' In WCF mode nothing is asked; the pending update is only flagged.
+                    If mApplicartionDlg.pWcfServer Then
+                        mApplicartionDlg.pPendienteActualizar = True
+
+                    Else
+                        If MsgBox(My.Resources.resMainMsgBox3, MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Resources.resMainTitleMsgBox2) = MsgBoxResult.Yes Then
+                            Dim cRuta As String
+
+                            cRuta = mApplicartionDlg.mApplication.Config.RutaUpdates & cFileNameDownload
+                            Try
+                                Process.Start(cRuta)
+                            Catch ex As Exception
+                                Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
+
+                            End Try
+                            Me.Close()
+                            Exit Sub
+                        End If
+                    End If
+                Else
+                    ' When there is no update file on disk, any pending flag is cleared.
+                    mApplicartionDlg.pPendienteActualizar = False
+                End If
+            End If
         Finally
             CerrarCliente(oClientSoap)
         End Try
