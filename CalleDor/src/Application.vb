@@ -293,6 +293,20 @@ Public Class Application
 
     End Function
 
+    ''' <summary>Closes a service client, or aborts it when it is faulted or closing fails. Nothing is ignored.</summary>
+    Friend Shared Sub CerrarCliente(ByVal oClient As ICommunicationObject)
+        If oClient Is Nothing Then Return
+        Try
+            If oClient.State = CommunicationState.Faulted Then
+                oClient.Abort()
+            Else
+                oClient.Close()
+            End If
+        Catch
+            oClient.Abort()
+        End Try
+    End Sub
+
     Public Sub Finalizar()
         RaiseEvent Close(Me)
     End Sub

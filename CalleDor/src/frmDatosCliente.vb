@@ -279,7 +279,7 @@ Public Class frmDatosCliente
             ' and registration does not go ahead.
             Throw
         Finally
-            CerrarCliente(oClient)
+            Application.CerrarCliente(oClient)
         End Try
 
 
@@ -305,21 +305,9 @@ Public Class frmDatosCliente
             ' message.
             Return False
         Finally
-            CerrarCliente(oClient)
+            Application.CerrarCliente(oClient)
         End Try
     End Function
-    Private Sub CerrarCliente(ByVal oClient As WSLTAdminCliente.ClientesClient)
-        If oClient Is Nothing Then Return
-        Try
-            If oClient.State = System.ServiceModel.CommunicationState.Faulted Then
-                oClient.Abort()
-            Else
-                oClient.Close()
-            End If
-        Catch
-            oClient.Abort()
-        End Try
-    End Sub
 
 #End Region
 

@@ -319,7 +319,7 @@ Public Class frmMain
         Try
             cHash = oClientSoap.GetHashVersion(WSLTAdminUpdates.UpdateseProductos.SOLROLIA, cFileNameDownload.ToUpper.Replace("SOLROLIA_", "").Replace("_", ".").Replace(".EXE", ""))
         Finally
-            CerrarCliente(oClientSoap)
+            Application.CerrarCliente(oClientSoap)
         End Try
 
         Dim oHash As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create
@@ -440,21 +440,10 @@ Public Class frmMain
                 End If
             End If
         Finally
-            CerrarCliente(oClientSoap)
+            Application.CerrarCliente(oClientSoap)
         End Try
     End Sub
 
-    Private Sub CerrarCliente(oClient As System.ServiceModel.ICommunicationObject)
-        Try
-            If oClient.State = System.ServiceModel.CommunicationState.Faulted Then
-                oClient.Abort()
-            Else
-                oClient.Close()
-            End If
-        Catch ex As Exception
-            oClient.Abort()
-        End Try
-    End Sub
     Private Sub tbPageInicio_Resize(sender As Object, e As EventArgs) Handles tbPageInicio.Resize
 
         If Not mfrmInicio Is Nothing Then
@@ -590,7 +579,7 @@ Public Class frmMain
         Catch ex As Exception
             Call clsUtils.Logs(ex.Message, mApplicartionDlg.pRuta)
         Finally
-            CerrarCliente(DirectCast(oClientSoap, System.ServiceModel.ICommunicationObject))
+            Application.CerrarCliente(DirectCast(oClientSoap, System.ServiceModel.ICommunicationObject))
         End Try
         ' An empty key makes the course link show resMainMsgBox5 instead of opening the page.
         If sKey <> "" Then
