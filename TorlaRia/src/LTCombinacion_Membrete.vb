@@ -38,19 +38,19 @@ Partial Public Class LTCombinacion
 
                     cField = GetFieldName(CType(child, FieldCode))
 
-                    elemento = New Run
-                    child.Text = " MERGEFORMAT "
-                    ' The complex field is taken to be laid out as a begin run, this code run,
-                    ' then separate, result and end runs. Those four sibling runs are removed.
-                    child.Parent.PreviousSibling.Remove()
-                    child.Parent.NextSibling.Remove()
-                    child.Parent.NextSibling.Remove()
-                    child.Parent.NextSibling.Remove()
-
-                    elemento.Append(New Text("##REMPLAZAMEMBRETE##"))
-                    CType(child.Parent.Parent, Paragraph).Parent.ReplaceChild(New Paragraph(elemento), CType(child.Parent.Parent, Paragraph))
-                    ' Stops scanning this header once a letterhead field has been replaced.
+                    ' Only a letterhead field is replaced, and scanning this header stops there.
                     If cField = "«Membrete_Primera_Pag»" Or cField = "Membrete_Primera_Pag" Or cField = "«Membrete_Todas_Pag»" Or cField = "Membrete_Todas_Pag" Then
+                        elemento = New Run
+                        child.Text = " MERGEFORMAT "
+                        ' The complex field is taken to be laid out as a begin run, this code run,
+                        ' then separate, result and end runs. Those four sibling runs are removed.
+                        child.Parent.PreviousSibling.Remove()
+                        child.Parent.NextSibling.Remove()
+                        child.Parent.NextSibling.Remove()
+                        child.Parent.NextSibling.Remove()
+
+                        elemento.Append(New Text("##REMPLAZAMEMBRETE##"))
+                        CType(child.Parent.Parent, Paragraph).Parent.ReplaceChild(New Paragraph(elemento), CType(child.Parent.Parent, Paragraph))
                         Exit For
                     End If
 
@@ -59,7 +59,7 @@ Partial Public Class LTCombinacion
                     Dim cField As String
                     cField = GetFieldName(CType(child, SimpleField))
 
-                    If Not String.IsNullOrEmpty(cField) Then
+                    If cField = "Membrete_Primera_Pag" Or cField = "Membrete_Todas_Pag" Then
                         Dim elemento As Run
                         Dim elementoText As Text
                         elemento = New Run
@@ -90,15 +90,17 @@ Partial Public Class LTCombinacion
                 Dim root As Object = oDocx.MainDocumentPart.HeaderParts(ii).RootElement
                 child = oDocx.MainDocumentPart.HeaderParts(ii).RootElement.Descendants.First
                 Dim cotinuar As Boolean = True
-                Do While cotinuar
+                Dim bReemplazado As Boolean = True
+                Do While bReemplazado
                     cotinuar = False
-                    ' If the scan fails after the tree changes, the empty Catch lets the Do loop
-                    ' start a fresh scan while a marker is still open.
+                    bReemplazado = False
+                    ' A pass that replaced a marker, finished or stopped by the empty Catch after the
+                    ' tree changed, is followed by a fresh scan. A pass that replaced none ends the loop.
                     Try
                         For Each childCode As OpenXmlElement In root.Descendants
 
-                            ' Starts collecting runs at «, and every collected element is removed
-                            ' when » is reached.
+                            ' Starts collecting runs at «, and the collected elements are removed
+                            ' when » closes a letterhead marker.
                             If childCode.InnerText = "«" Then
                                 dicRuns.Clear()
                                 cotinuar = True
@@ -122,9 +124,13 @@ Partial Public Class LTCombinacion
 
                                 Dim padre As OpenXmlElement
                                 padre = dicRuns("0").Parent.Parent
-                                For Each oRun As OpenXmlElement In dicRuns.Values
-                                    oRun.Remove()
-                                Next
+                                ' Only a letterhead marker's runs are removed; other text between « and » stays.
+                                If cCode = "«Membrete_Primera_Pag»" Or cCode = "Membrete_Primera_Pag" Or cCode = "«Membrete_Todas_Pag»" Or cCode = "Membrete_Todas_Pag" Then
+                                    For Each oRun As OpenXmlElement In dicRuns.Values
+                                        oRun.Remove()
+                                    Next
+                                    bReemplazado = True
+                                End If
                                 If cCode = "«Membrete_Primera_Pag»" Or cCode = "Membrete_Primera_Pag" Then
                                     padre.ReplaceChild(elemento, childCode)
                                     cCode = ""
@@ -355,6 +361,7 @@ Partial Public Class LTCombinacion
         aipChunk1 = o.MainDocumentPart.AddAlternativeFormatImportPart(AlternativeFormatImportPartType.WordprocessingML)
         fsSource = New FileStream(ficheroOrigen, FileMode.Open)
         aipChunk1.FeedData(fsSource)
+        fsSource.Close()
         chunk1 = New AltChunk
         chunk1.Id = o.MainDocumentPart.GetIdOfPart(aipChunk1)
         ' If no Text holds the tag, the Catch skips the insert, but the import part has already

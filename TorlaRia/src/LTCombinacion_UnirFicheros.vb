@@ -81,6 +81,9 @@ Partial Public Class LTCombinacion
         Dim Documento2 As WordprocessingDocument = WordprocessingDocument.Open(oStreamOrigen, True)
         ' Ponemos el documento en paquete formato PACKAGE
         Documento2.ChangeDocumentType(DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+        ' The source body ends with its own section properties, so the destination's are dropped
+        ' and the body still ends with the only ones.
+        If TypeOf Documento.MainDocumentPart.Document.Body.LastChild Is SectionProperties Then Documento.MainDocumentPart.Document.Body.LastChild.Remove()
         ' Introducimos el separador
         Documento.MainDocumentPart.Document.Body.InsertAfter(New Paragraph(New Run(New Text("##SEPARADOR##"))), Documento.MainDocumentPart.Document.Body.LastChild)
         ' Introduce una cadena especial que luego sustituiremos por el contenido de un fichero que no ha dado problemas

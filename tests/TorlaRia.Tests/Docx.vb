@@ -8,8 +8,8 @@ Module Docx
         Return ms
     End Function
 
-    ''' <summary>Gives the document a default header holding the paragraph.</summary>
-    Public Function ConCabecera(doc As MemoryStream, cabecera As W.Paragraph) As MemoryStream
+    ''' <summary>Gives the document a default header holding the paragraphs.</summary>
+    Public Function ConCabecera(doc As MemoryStream, ParamArray cabecera() As W.Paragraph) As MemoryStream
         Using d As WordprocessingDocument = WordprocessingDocument.Open(doc, True)
             Dim h = d.MainDocumentPart.AddNewPart(Of HeaderPart)()
             h.Header = New W.Header(cabecera)

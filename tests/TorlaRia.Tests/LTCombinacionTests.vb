@@ -79,6 +79,27 @@ Public Class LTCombinacionTests
         Assert.EndsWith(";[uno][dos]", partes(2))
     End Sub
 
+    ''' <summary>
+    ''' Only the letterhead marker is replaced: another merge field, a PAGE field, a field typed as «text» and a
+    ''' lone « in the header stay, and the merge ends.
+    ''' </summary>
+    <Fact>
+    Public Sub CombinaOpenXmlConservaLoDemasDeLaCabecera()
+        Dim membrete As String = Path.GetTempFileName()
+        File.WriteAllBytes(membrete, Docx.ConCabecera(Docx.Crear(Docx.Parrafo("carta")), Docx.Parrafo("MEMBRETE")).ToArray())
+        Dim pagina As New W.Paragraph(New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.Begin}), New W.Run(New W.FieldCode(" PAGE ")),
+                                      New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.Separate}), New W.Run(New W.Text("7")),
+                                      New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.End}))
+        Dim marcado As New W.Paragraph(New W.Run(New W.Text("«")), New W.Run(New W.Text("NOMBRE")), New W.Run(New W.Text("»")))
+        Dim plantilla = Docx.ConCabecera(Docx.Crear(Docx.Parrafo("cuerpo")), Campo("NOMBRE"), pagina, marcado, Docx.Parrafo("«"), Campo("Membrete_Todas_Pag"))
+        Dim doc As New LTDocCombinacion(LTDocCombinacion.enumTiposDocumento.OpenXML, plantilla)
+        Assert.True(Task.Run(Sub() Combinacion(doc, membrete)).Wait(60000))
+        Using d = WordprocessingDocument.Open(CType(doc.DocCombinados(0), Stream), False)
+            Dim cabecera = d.MainDocumentPart.HeaderParts.Single.Header
+            Assert.Equal({"Ana & Cía", "7", "Ana & Cía", "«", "MEMBRETE"}, cabecera.Elements(Of W.Paragraph).Select(Function(p) String.Concat(p.Descendants(Of W.Text).Select(Function(t) t.Text))))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CombinaOpenXmlUnidoConSaltoDePagina()
         Dim doc As New LTDocCombinacion(LTDocCombinacion.enumTiposDocumento.OpenXML, Docx.Crear(Docx.Parrafo("Hola «NOMBRE»"))) With {
@@ -90,6 +111,14 @@ Public Class LTCombinacionTests
         Assert.Equal("Hola Ana & Cía||Hola Luis", Docx.Texto(ms))
         Using d = WordprocessingDocument.Open(ms, False)
             Assert.Equal(W.BreakValues.Page, d.MainDocumentPart.Document.Descendants(Of W.Break).Single.Type.Value)
+        End Using
+        ' A template whose body ends with its section properties: the joined body ends with one copy.
+        doc.Plantilla = Docx.ConCabecera(Docx.Crear(Docx.Parrafo("Hola «NOMBRE»")), Docx.Parrafo("cabecera"))
+        doc.DocCombinados.Clear()
+        Combinacion(doc)
+        Using d = WordprocessingDocument.Open(CType(doc.DocCombinados.Single, Stream), False)
+            Dim cuerpo = d.MainDocumentPart.Document.Body
+            Assert.Same(cuerpo.Elements(Of W.SectionProperties).Single, cuerpo.LastChild)
         End Using
     End Sub
 
@@ -117,6 +146,7 @@ Public Class LTCombinacionTests
         File.WriteAllBytes(destino, Docx.Crear(Docx.Parrafo("inicio"), Docx.Parrafo("##ANEXO##"), Docx.Parrafo("fin")).ToArray())
         LTCombinacion.UnirFicheros(origen, destino, "##ANEXO##")
         Assert.Equal("inicio||anexo|fin", Texto(destino))
+        File.AppendAllText(origen, "") ' the source file is no longer held open
         File.WriteAllBytes(destino, LTCombinacion.UnirFicheros(New MemoryStream(File.ReadAllBytes(origen)), Docx.Crear(Docx.Parrafo("inicio"))).ToArray())
         Assert.Equal("inicio|anexo", Texto(destino))
     End Sub
