@@ -256,6 +256,9 @@ Public Class clsAmazonCloud
             chilkatTask.SleepMs(50)
 
         End While
+        If Not chilkatTask.TaskSuccess Then
+            Throw New Exception(chilkatTask.ResultErrorText)
+        End If
     End Sub
     ''' <summary>
     ''' Guarda un archivo existente al bucket elegido.    
@@ -295,6 +298,9 @@ Public Class clsAmazonCloud
             chilkatTask.SleepMs(50)
 
         End While
+        If Not chilkatTask.TaskSuccess Then
+            Throw New Exception(chilkatTask.ResultErrorText)
+        End If
 
     End Sub
     ''' <summary>
@@ -416,7 +422,7 @@ Public Class clsAmazonCloud
             ' with its part number.
             Dim eTag As String = rest.ResponseHdrByName("ETag")
             If rest.LastMethodSuccess <> True Then
-                Exit Sub
+                Throw New Exception(rest.LastErrorText)
             End If
 
             ' Keep track of the ETag and part numbers for each successful part upload.
@@ -444,10 +450,11 @@ Public Class clsAmazonCloud
         ' object after this request.
         rest.AddQueryParam("uploadId", uploadId)
         responseMultiPart = rest.FullRequestString("POST", "/" & rutaDestino, listaPart.GetXml)
-        If rest.LastMethodSuccess = True Then
-            rest.Disconnect(500)
-            Me.http.CloseAllConnections()
+        If (rest.LastMethodSuccess = False) Or (rest.ResponseStatusCode <> 200) Then
+            Throw New Exception(rest.LastErrorText)
         End If
+        rest.Disconnect(500)
+        Me.http.CloseAllConnections()
     End Sub
     ''' <summary>
     ''' Guarda un archivo existente al bucket elegido subiéndolo por partes, leyendo el fichero por bloques.    
@@ -554,7 +561,7 @@ Public Class clsAmazonCloud
                                 Throw New Exception("Error al Subir el fichero(PUT):" & vbNewLine & vbNewLine & rest.LastErrorText)
                             End If
                         Catch ex As Exception
-                            MsgBox("Al enviar el bloque:" & vbNewLine & vbNewLine & ex.Message)
+                            Throw New Exception("Al enviar el bloque:" & vbNewLine & vbNewLine & ex.Message)
                         End Try
 
                         Try
@@ -592,12 +599,12 @@ Public Class clsAmazonCloud
 
                 responseMultiPart = rest.FullRequestString("POST", "/" & rutaDestino, estructuraXML.GetXml())
 
-                If rest.LastMethodSuccess <> True Then
-                    Exit Sub
+                If (rest.LastMethodSuccess = False) Or (rest.ResponseStatusCode <> 200) Then
+                    Throw New Exception(rest.LastErrorText)
                 End If
                 rest.Disconnect(500)
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
+                Throw
             End Try
         Catch ex As Exception
             rest.Disconnect(500)
@@ -1324,7 +1331,7 @@ Public Class clsAmazonCloud
     ''' <param name="rutaDestino">La nueva ruta de la carpeta <remarks>Directorio\Carpeta renombrada</remarks></param>
     Public Sub RenombrarCarpeta(ByVal rutaOrigen As String, ByVal rutaDestino As String)
         Try
-            ' CopiarDirectorio returns True whenever it does not throw.
+            ' CopiarDirectorio returns True only when every entry was copied.
             If CopiarDirectorio(rutaOrigen, rutaDestino) Then
                 BorrarDirectorio(rutaOrigen)
             End If
@@ -1446,11 +1453,12 @@ Public Class clsAmazonCloud
     ''' <returns>Devuelve un booleano indicando si se ha realizado con éxito el movimiento del directorio</returns>
     Public Function MoverDirectorio(ByVal rutaOrigen As String, ByVal rutaDestino As String, Optional ByVal BucketDestino As String = "")
         Try
-            If CopiarDirectorio(rutaOrigen, rutaDestino) Then
+            ' The source is deleted only when every entry was copied.
+            If CopiarDirectorio(rutaOrigen, rutaDestino, BucketDestino) Then
                 BorrarDirectorio(rutaOrigen)
+                Return True
             End If
-            ' Returns True whenever no exception escapes.
-            Return True
+            Return False
         Catch ex As Exception
             Throw
         End Try
@@ -1501,29 +1509,30 @@ Public Class clsAmazonCloud
             ' getDir skips the source folder's own marker, so the destination marker comes only
             ' from the step above.
             Dim ficherosAcopiar As DataSet = getDir(rutaOrigen, "")
+            Dim bCopiados As Boolean = True
             If Not IsNothing(ficherosAcopiar) Then
                 If ficherosAcopiar.Tables(0).Rows.Count > 0 Then
                     For Each fichero As DataRow In ficherosAcopiar.Tables(0).Rows
-                        ' Errors on single entries are swallowed, so one failing file does not
-                        ' stop the rest and does not change the True result.
+                        ' An error on a single entry does not stop the rest, but makes the result
+                        ' False, so callers that move the folder keep the source.
                         Try
                             'si es un directorio
                             If fichero.Item("FICHERO").ToString.Last = "/" Then
                                 ' Subfolders recurse with the same bucket and region arguments.
-                                CopiarDirectorio(rutaOrigen & fichero.Item("FICHERO"), rutaDestino & fichero.Item("FICHERO"), BucketDestino, RegionDestino)
+                                If Not CopiarDirectorio(rutaOrigen & fichero.Item("FICHERO"), rutaDestino & fichero.Item("FICHERO"), BucketDestino, RegionDestino) Then bCopiados = False
                                 Continue For
                             End If
                             'si es un fichero
-                            CopiarFichero(rutaOrigen & fichero.Item("FICHERO"), rutaDestino & fichero.Item("FICHERO"), BucketDestino, RegionDestino)
+                            If Not CopiarFichero(rutaOrigen & fichero.Item("FICHERO"), rutaDestino & fichero.Item("FICHERO"), BucketDestino, RegionDestino) Then bCopiados = False
 
                         Catch ex As Exception
-
+                            bCopiados = False
                         End Try
                     Next
                 End If
 
             End If
-            Return True
+            Return bCopiados
         Catch ex As Exception
             Throw
         End Try
@@ -1688,6 +1697,9 @@ Public Class clsAmazonCloud
             End If
             chilkatTask.SleepMs(50)
         End While
+        If Not chilkatTask.TaskSuccess Then
+            Throw New Exception(chilkatTask.ResultErrorText)
+        End If
 
         ' This runs only after the loop sees Finished, so the task's result is complete.
         Dim contenido As Byte() = chilkatTask.GetResultBytes()
@@ -1729,6 +1741,9 @@ Public Class clsAmazonCloud
             chilkatTask.SleepMs(50)
 
         End While
+        If Not chilkatTask.TaskSuccess Then
+            Throw New Exception(chilkatTask.ResultErrorText)
+        End If
         ' Returns the local path it was given.
         Return rutaDestinoLocal
     End Function
@@ -2143,7 +2158,7 @@ Public Class clsAmazonCloud
 
             grant.UpdateString("Version", "2012-10-17")
             grant.UpdateString("Statement[0].Action[0]", Permiso)
-            grant.UpdateString("Statement[0].Effect", IIf(Permitir, "Allow", "Denied"))
+            grant.UpdateString("Statement[0].Effect", IIf(Permitir, "Allow", "Deny"))
             grant.UpdateString("Statement[0].Resource", "arn:aws:s3:::" & _Bucket & "/*")
             ' Principal "*" makes the statement apply to any requester.
             grant.UpdateString("Statement[0].Principal", "*")

@@ -195,4 +195,10 @@ Public Class Task
     Public Function GetResultBytes() As Byte()
         Return TryCast(result, Byte())
     End Function
+    ''' <summary>Whether the task's method succeeded: a finished task with a result that is not False.</summary>
+    Public ReadOnly Property TaskSuccess As Boolean
+        Get
+            Return Finished AndAlso result IsNot Nothing AndAlso Not False.Equals(result)
+        End Get
+    End Property
 End Class

@@ -213,6 +213,7 @@ Friend Module S3
         Dim dir = IO.Path.Combine(root, bucket)
         Dim regionFile = IO.Path.Combine(root, bucket & ".region")
         If key = "" AndAlso rq.Has("policy") AndAlso Directory.Exists(dir) Then
+            If Regex.Matches(rq.Text, """Effect""\s*:\s*""(?!(Allow|Deny)"")").Count > 0 Then Return Err(400, "MalformedPolicy")
             File.WriteAllBytes(IO.Path.Combine(root, bucket & ".policy"), rq.Body)
             Return New Reply(204)
         End If

@@ -7,8 +7,9 @@ Imports System.Security.Cryptography.X509Certificates
 ' Points the cloud hosts the code names at stubs/CloudStandIn on 127.0.0.2 (hosts file lines), with a
 ' certificate made by openssl that this process trusts, and starts the stand-in once.
 Friend Module Nube
-    Public Const Bucket As String = "torlaria-pruebas"
+    Public Const Bucket As String = "torlaria-pruebas", OtroBucket As String = "torlaria-otro"
     Public ReadOnly Hosts As String() = {"s3.amazonaws.com", "s3-eu-west-1.amazonaws.com", Bucket & ".s3.amazonaws.com", "s3." & Bucket & ".s3.amazonaws.com",
+        OtroBucket & ".s3.amazonaws.com", "s3." & OtroBucket & ".s3.amazonaws.com",
         "www.googleapis.com", "accounts.google.com", "graph.microsoft.com", "login.microsoftonline.com"}
     Private mDatos As String
 

@@ -51,6 +51,23 @@ Public Class NubeTests
         s3.BorrarFichero("Archivo\a.txt")
         s3.BorrarDirectorio("Archivo")
         Assert.Empty(Ficheros(s3.getDir("", "")))
+        Assert.True(s3.EstablecerPermisosBucket("s3:GetObject", False))
+    End Sub
+
+    ''' <summary>A folder moved to another bucket lands there; while that bucket is missing, uploads to it fail and the move keeps the source.</summary>
+    <Fact>
+    Public Sub AmazonS3MueveCarpetaAOtroBucket()
+        Dim s3 = NuevoS3()
+        s3.GuardarFichero(a, "Mover\a.txt")
+        Dim otro As New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.OtroBucket)
+        Assert.ThrowsAny(Of Exception)(Sub() otro.GuardarFichero(a, "a.txt"))
+        Assert.False(s3.MoverDirectorio("Mover", "Mover", Nube.OtroBucket))
+        Assert.Equal(a, s3.DescargarFichero("Mover\a.txt"))
+        otro.CrearBucket(Nube.OtroBucket, "eu-west-1")
+        Assert.True(s3.MoverDirectorio("Mover", "Movido", Nube.OtroBucket))
+        Assert.False(s3.ExisteDirectorio("Mover"))
+        Assert.Equal(a, New clsAmazonCloud("AKIDPRUEBA", "secreto", Nube.OtroBucket).DescargarFichero("Movido\a.txt"))
+        s3.BorrarDirectorio("Movido")
     End Sub
 
     <Fact>
