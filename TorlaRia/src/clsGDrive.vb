@@ -3036,7 +3036,7 @@ Fin:
     ''' downloads it is received bytes divided by 5242880, converted by rounding.
     ''' </summary>
     Public Event Progreso(nPart As Long, nTotalParts As Long, nbytesUploaded As Long, TotalBytes As Long)
-    Public Event Abortar(cancel As Boolean)
+    Public Event Abortar(ByRef cancel As Boolean)
 #End Region
 
 #Region "Excepciones"

@@ -97,10 +97,10 @@ Public Class clsOneDrive
         End If
 
         ' If a refresh token is already available, renew the access token with it.
+        ' RenewAccessToken stores the new refresh token itself.
         If m_strRefreshToken <> "" Then
 
-            m_strRefreshToken = RenewAccessToken(m_strRefreshToken, bjSonString)
-            Return m_strRefreshToken
+            Return RenewAccessToken(m_strRefreshToken, bjSonString)
 
         End If
         ' The application now loads the URL in a browser.
@@ -1265,6 +1265,7 @@ Public Class clsOneDrive
             Dim json As New Chilkat.JsonObject()
             json.EmitCompact = False
             json.LoadSb(responseStr)
+            Throw New ExcepcionGenericaDrive("Response status = " & responseStatusCode)
 
         End If
 
@@ -1852,7 +1853,7 @@ Public Class clsOneDrive
     ''' Raised on each polling pass of DescargarFicheroStream, which checks its cancel flag right
     ''' after.
     ''' </summary>
-    Public Event Abortar(cancel As Boolean)
+    Public Event Abortar(ByRef cancel As Boolean)
 
     'Tipos de documento de OneDrive
     Public Enum eTypeOpen
