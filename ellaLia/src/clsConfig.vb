@@ -553,9 +553,10 @@ Public Class clsConfig
             ' not only the OCR settings.
             cfg.Serialize(sw, Me)
         Catch ex As Exception
+            ' The exception goes to the caller, and Finally still closes the writer. After a
+            ' failure the file can be left empty or partial.
+            Throw
         Finally
-            ' Serialization errors are not passed on. After a failure the file can be left empty
-            ' or partial.
             sw.Close()
         End Try
     End Sub
