@@ -195,31 +195,30 @@ Partial Public Class LTCombinacion
                 ' el is Object under Option Strict Off, so Text and Parent are bound at run time.
                 If TypeOf el Is FieldCode Then
                     Dim field_nombre As String = CStr(GetFieldName(CType(el, FieldCode)))
-                    'creamos el elemento a reemplazar con el campo que queremos
-                    Dim r As New Run()
 
-                    'elminar los elementos codigo y las cosillas sucias de word que se quedan pillando
-                    el.Text = " MERGEFORMAT "
-                    ' There is no Catch around these removals, so a field missing any of these
-                    ' siblings throws out of the method.
-                    el.Parent.PreviousSibling.Remove()
-                    'Eliminar destinatario
-                    el.Parent.NextSibling.Remove()
-
-                    'Elimino el botón y la fecha
-                    el.Parent.NextSibling.Remove()
-                    el.Parent.NextSibling.Remove()
-
-                    r.Append(New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##"))
-
-                    'reemplazamos el párrafo del campo por el nuevo con el texto de marca
-                    CType(el.Parent.Parent, Paragraph).Parent.ReplaceChild(Of Paragraph)(New Paragraph(r), CType(el.Parent.Parent, Paragraph))
-
-                    'Caso especial, al lo cerrar no tiene mácro
+                    ' Only a letterhead field is replaced, and the scan of this header stops there.
                     If field_nombre = "«Membrete_Primera_Pag»" OrElse field_nombre = "Membrete_Primera_Pag" _
                         OrElse field_nombre = "«Membrete_Todas_Pag»" OrElse field_nombre = "Membrete_Todas_Pag" Then
+                        'creamos el elemento a reemplazar con el campo que queremos
+                        Dim r As New Run()
 
-                        ' The scan of this header stops once a letterhead field is reached.
+                        'elminar los elementos codigo y las cosillas sucias de word que se quedan pillando
+                        el.Text = " MERGEFORMAT "
+                        ' There is no Catch around these removals, so a field missing any of these
+                        ' siblings throws out of the method.
+                        el.Parent.PreviousSibling.Remove()
+                        'Eliminar destinatario
+                        el.Parent.NextSibling.Remove()
+
+                        'Elimino el botón y la fecha
+                        el.Parent.NextSibling.Remove()
+                        el.Parent.NextSibling.Remove()
+
+                        r.Append(New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##"))
+
+                        'reemplazamos el párrafo del campo por el nuevo con el texto de marca
+                        CType(el.Parent.Parent, Paragraph).Parent.ReplaceChild(Of Paragraph)(New Paragraph(r), CType(el.Parent.Parent, Paragraph))
+
                         Exit For
                     End If
                 ElseIf TypeOf el Is SimpleField Then
@@ -227,7 +226,7 @@ Partial Public Class LTCombinacion
                     Dim field_nombre As String = GetFieldName(CType(el, SimpleField))
 
                     'eliminar los elementos codigo y las cosillas sucias de word que se quedan pillando
-                    If Not String.IsNullOrEmpty(field_nombre) Then 'puede que ya lo hayamos eliminado
+                    If field_nombre = "Membrete_Primera_Pag" OrElse field_nombre = "Membrete_Todas_Pag" Then
                         'creamos el elemento a reemplazar con el campo que queremos
                         Dim r As New Run()
                         Dim t As New DocumentFormat.OpenXml.Wordprocessing.Text("##REMPLAZAMEMBRETE##")

@@ -88,14 +88,13 @@ Partial Public Class LTCombinacion
                 cCode = ""
 
                 Dim root As Object = oDocx.MainDocumentPart.HeaderParts(ii).RootElement
-                child = oDocx.MainDocumentPart.HeaderParts(ii).RootElement.Descendants.First
+                child = oDocx.MainDocumentPart.HeaderParts(ii).RootElement.Descendants.Last
                 Dim cotinuar As Boolean = True
-                Dim bReemplazado As Boolean = True
-                Do While bReemplazado
+                Do While cotinuar
                     cotinuar = False
-                    bReemplazado = False
-                    ' A pass that replaced a marker, finished or stopped by the empty Catch after the
-                    ' tree changed, is followed by a fresh scan. A pass that replaced none ends the loop.
+                    ' If the scan fails after the tree changes, the empty Catch lets the Do loop
+                    ' start a fresh scan while a marker is still open. A scan that reaches the last
+                    ' element ends the loop.
                     Try
                         For Each childCode As OpenXmlElement In root.Descendants
 
@@ -129,7 +128,6 @@ Partial Public Class LTCombinacion
                                     For Each oRun As OpenXmlElement In dicRuns.Values
                                         oRun.Remove()
                                     Next
-                                    bReemplazado = True
                                 End If
                                 If cCode = "«Membrete_Primera_Pag»" Or cCode = "Membrete_Primera_Pag" Then
                                     padre.ReplaceChild(elemento, childCode)

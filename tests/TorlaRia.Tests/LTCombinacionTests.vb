@@ -80,13 +80,18 @@ Public Class LTCombinacionTests
     End Sub
 
     ''' <summary>
-    ''' Only the letterhead marker is replaced: another merge field, a PAGE field, a field typed as «text» and a
-    ''' lone « in the header stay, and the merge ends.
+    ''' Only the letterhead marker is replaced, by the letterhead or by nothing: another merge field, a PAGE
+    ''' field, a field typed as «text» and a lone « in the header stay, and the merge ends.
     ''' </summary>
-    <Fact>
-    Public Sub CombinaOpenXmlConservaLoDemasDeLaCabecera()
-        Dim membrete As String = Path.GetTempFileName()
-        File.WriteAllBytes(membrete, Docx.ConCabecera(Docx.Crear(Docx.Parrafo("carta")), Docx.Parrafo("MEMBRETE")).ToArray())
+    <Theory>
+    <InlineData("MEMBRETE")>
+    <InlineData("")>
+    Public Sub CombinaOpenXmlConservaLoDemasDeLaCabecera(textoMembrete As String)
+        Dim membrete As String = ""
+        If textoMembrete <> "" Then
+            membrete = Path.GetTempFileName()
+            File.WriteAllBytes(membrete, Docx.ConCabecera(Docx.Crear(Docx.Parrafo("carta")), Docx.Parrafo(textoMembrete)).ToArray())
+        End If
         Dim pagina As New W.Paragraph(New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.Begin}), New W.Run(New W.FieldCode(" PAGE ")),
                                       New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.Separate}), New W.Run(New W.Text("7")),
                                       New W.Run(New W.FieldChar() With {.FieldCharType = W.FieldCharValues.End}))
@@ -96,7 +101,7 @@ Public Class LTCombinacionTests
         Assert.True(Task.Run(Sub() Combinacion(doc, membrete)).Wait(60000))
         Using d = WordprocessingDocument.Open(CType(doc.DocCombinados(0), Stream), False)
             Dim cabecera = d.MainDocumentPart.HeaderParts.Single.Header
-            Assert.Equal({"Ana & Cía", "7", "Ana & Cía", "«", "MEMBRETE"}, cabecera.Elements(Of W.Paragraph).Select(Function(p) String.Concat(p.Descendants(Of W.Text).Select(Function(t) t.Text))))
+            Assert.Equal({"Ana & Cía", "7", "Ana & Cía", "«", textoMembrete}.Where(Function(t) t <> ""), cabecera.Elements(Of W.Paragraph).Select(Function(p) String.Concat(p.Descendants(Of W.Text).Select(Function(t) t.Text))))
         End Using
     End Sub
 
