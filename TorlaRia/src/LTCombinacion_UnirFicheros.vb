@@ -81,8 +81,8 @@ Partial Public Class LTCombinacion
         Dim Documento2 As WordprocessingDocument = WordprocessingDocument.Open(oStreamOrigen, True)
         ' Ponemos el documento en paquete formato PACKAGE
         Documento2.ChangeDocumentType(DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
-        ' The source body ends with its own section properties, so the destination's are dropped
-        ' and the body still ends with the only ones.
+        ' Both records come from one template, so the source body ends with the same section
+        ' properties. The destination's are dropped, and the joined body ends with one copy.
         If TypeOf Documento.MainDocumentPart.Document.Body.LastChild Is SectionProperties Then Documento.MainDocumentPart.Document.Body.LastChild.Remove()
         ' Introducimos el separador
         Documento.MainDocumentPart.Document.Body.InsertAfter(New Paragraph(New Run(New Text("##SEPARADOR##"))), Documento.MainDocumentPart.Document.Body.LastChild)
