@@ -235,12 +235,6 @@ Partial Public Class LTCombinacion
 
                         'reemplazamos el párrafo del campo por el nuevo con el texto de marca
                         CType(el.Parent, Paragraph).Parent.ReplaceChild(Of Paragraph)(New Paragraph(r), CType(el.Parent, Paragraph))
-                    End If
-
-                    'Caso especial, al lo cerrar no tiene mácro
-                    If field_nombre = "«Membrete_Primera_Pag»" OrElse field_nombre = "Membrete_Primera_Pag" _
-                        OrElse field_nombre = "«Membrete_Todas_Pag»" OrElse field_nombre = "Membrete_Todas_Pag" Then
-
                         Exit For
                     End If
                 End If

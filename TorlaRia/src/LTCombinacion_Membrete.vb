@@ -69,8 +69,6 @@ Partial Public Class LTCombinacion
 
                         elemento.Append(elementoText)
                         CType(child.Parent, Paragraph).Parent.ReplaceChild(New Paragraph(elemento), CType(child.Parent, Paragraph))
-                    End If
-                    If cField = "«Membrete_Primera_Pag»" Or cField = "Membrete_Primera_Pag" Or cField = "«Membrete_Todas_Pag»" Or cField = "Membrete_Todas_Pag" Then
                         Exit For
                     End If
 
