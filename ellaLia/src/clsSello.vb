@@ -186,9 +186,8 @@ Public Class clsSello
     End Sub
 
     Public Sub TextAdd(ByVal cName As String, ByVal eType As clsObjTexto.eTypeObjText, Optional ByVal cText As String = "", Optional ByVal oFont As Font = Nothing, Optional ByVal oColor As Color = Nothing, Optional ByVal x As Integer = 0, Optional ByVal y As Integer = 0)
-        ' If oColor is omitted it is Color.Empty, whose ToArgb is 0. Color.FromArgb(0) has alpha
-        ' 0, so the label's text is fully transparent.
-        Dim oclsObjText As New clsObjTexto(cName, eType, cText, oFont, oColor.ToArgb, x, y)
+        ' If oColor is omitted it is Color.Empty, and the text is black, as frmSelloObjTexto's new texts are.
+        Dim oclsObjText As New clsObjTexto(cName, eType, cText, oFont, If(oColor.IsEmpty, Color.Black, oColor).ToArgb, x, y)
         m_oCollectionText.Add(oclsObjText)
         AddHandler oclsObjText.ChangePoint, AddressOf ChangeText
         TextAdd(oclsObjText)

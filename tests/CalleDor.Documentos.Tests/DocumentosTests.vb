@@ -159,6 +159,7 @@ Public Class DocumentosTests
     Public Sub UnSelloGuardadoComoPredeterminadoVuelveConSuTextoYSeAplica()
         Dim app = Conectada()
         Dim cCargado As String = Nothing
+        Dim nAlfa As Integer
         Using frm = AbreMain(app, Pdf(app.pRuta & "doc.pdf", 595))
             Dim doc = Documentos(frm)
             Dim Vistos = Conducir(Sub() doc.mnuGestionarSellos.PerformClick(),
@@ -172,6 +173,7 @@ Public Class DocumentosTests
                                       If s Is Nothing Then Escribir(f, "Mi sello") : Return
                                       Clic(s, "btoAddSello")
                                       Clic(s, "btoNuevo")
+                                      nAlfa = s.oPicContenedor.Controls.OfType(Of Label).Last.ForeColor.A
                                       s.lbObjetos.SelectedIndex = 1
                                       GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(s.lbObjetos, {EventArgs.Empty})
                                       s.oPanelColor.BackColor = Color.Red
@@ -185,6 +187,8 @@ Public Class DocumentosTests
                                   End Sub)
             Assert.Equal({Resources.resSelloMsgBox1}, Vistos)
             Assert.Equal("Recibido", cCargado)
+            ' A new text with no colour given is opaque.
+            Assert.Equal(255, nAlfa)
             Assert.True(File.Exists(app.mApplication.Config.RutaSellos & "Predeterminado.xml"))
             Assert.True(doc.m_bGuardado)
 
