@@ -291,7 +291,7 @@ Public Class clsAmazonCloud
         While (chilkatTask.Finished = False)
             If chilkatTask.PercentDone <> lastProgress Then
                 lastProgress = chilkatTask.PercentDone
-                RaiseEvent Progreso(1, 1, CInt((lastProgress * nBytes) / 100), nBytes)
+                RaiseEvent Progreso(1, 1, CLng((lastProgress * nBytes) / 100), nBytes)
                 ' This overload also raises ProgresoPorcentaje with the same percentage.
                 RaiseEvent ProgresoPorcentaje(lastProgress)
             End If
@@ -1497,7 +1497,7 @@ Public Class clsAmazonCloud
             ' For "Docs/Nueva/", Split gives "Docs", "Nueva" and "", so the second-to-last piece
             ' is the folder. That makes nombreDirectorio "Nueva/" and contenedorDirectorio
             ' "Docs/".
-            Dim contenedorDirectorio As String = rutaDestino.Replace(nombreDirectorio, "") ' la ruta sin el último directorio
+            Dim contenedorDirectorio As String = rutaDestino.Substring(0, rutaDestino.Length - nombreDirectorio.Length) ' la ruta sin el último directorio
 
 
             ' Ahora veremos si existe la ruta de destino; si no existe se crea antes de copiar los archivos.
@@ -1735,7 +1735,7 @@ Public Class clsAmazonCloud
                 lastProgress = chilkatTask.PercentDone
 
                 'En un explorador, al pasar fichero por fichero, el evento aquí lanzado pertenece a cada fichero
-                RaiseEvent Progreso(1, 1, CInt((lastProgress * nBytes) / 100), nBytes)
+                RaiseEvent Progreso(1, 1, CLng((lastProgress * nBytes) / 100), nBytes)
 
             End If
             chilkatTask.SleepMs(50)
@@ -1866,13 +1866,14 @@ Public Class clsAmazonCloud
                         If fila.Last = "/" Then
                             Dim fila1 As DataRow = dtDirectorio.Rows.Add
                             If ruta <> "" Then
-                                fila = fila.Replace(ruta, "")
+                                fila = fila.Substring(ruta.Length)
                             End If
                             fila1("FICHERO") = fila
-                        Else
+                        ElseIf fila.EndsWith(filtroFinal) Then
+                            ' S3 lists by prefix only, so the filter's ending is checked here.
                             Dim fila1 As DataRow = dtDirectorio.Rows.Add
                             If ruta <> "" Then
-                                fila = fila.Replace(ruta, "")
+                                fila = fila.Substring(ruta.Length)
                             End If
 
                             fila1("FICHERO") = fila
@@ -1908,7 +1909,7 @@ Public Class clsAmazonCloud
                     Dim fila1 As DataRow = dtDirectorio.Rows.Add
 
                     If ruta <> "" Then
-                        fila = fila.Replace(ruta, "")
+                        fila = fila.Substring(ruta.Length)
                     End If
                     fila1("FICHERO") = fila
                 Next

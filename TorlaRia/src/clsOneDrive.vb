@@ -528,8 +528,8 @@ Public Class clsOneDrive
 
             End If
 
-            If strRutaPadre = "" Then
-                ' An empty parent path takes the root id from the first child, so this needs at
+            If strRutaPadre = "/" Or strRutaPadre = "" Then
+                ' The root ("/" or empty) takes its id from the first child, so this needs at
                 ' least one item already in the root.
                 http.SetUrlVar("parent_item_id", j_parent.StringOf("value[0].parentReference.id"))
 
@@ -825,8 +825,8 @@ Public Class clsOneDrive
             Dim sNumBytes As New Chilkat.StringBuilder
             Dim sContentRange As New Chilkat.StringBuilder
 
-            'Token
-            http.AuthToken = _Token
+            ' The session's upload URL is pre-authenticated, so no bearer token goes to its host.
+            http.AuthToken = ""
 
             'Bucle para escribir todos los bytes
             Dim numBytesLeft As Long = nTotalBytes
@@ -976,11 +976,11 @@ Public Class clsOneDrive
             Dim sNumBytes As New Chilkat.StringBuilder
             Dim sContentRange As New Chilkat.StringBuilder
 
-            'Token
-            http.AuthToken = _Token
+            ' The session's upload URL is pre-authenticated, so no bearer token goes to its host.
+            http.AuthToken = ""
 
             'Bucle para escribir todos los bytes
-            Dim numBytesLeft As Long = nTotalBytes
+            Dim numBytesLeft As Long = FicheroOrigen.Length
 
             'Bloque de bytes a enviar.
             Dim bytesTest As Byte()
@@ -988,9 +988,9 @@ Public Class clsOneDrive
             Dim iByteStart As Long = 0
             ' nTotalBytes above is the index of the last byte (Length - 1), and every range in
             ' this loop is inclusive. For a 1,000,000-byte array the first request carries bytes 0
-            ' to 327680, which is 327,681 bytes, sent as "bytes 0-327680/1000000". numBytesLeft
-            ' then drops from 999,999 to 672,318.
-            Dim iByteEnd As Long = bytesPart
+            ' to 327679, which is 327,680 bytes (the service takes fragments in 320 KiB steps), sent
+            ' as "bytes 0-327679/1000000". numBytesLeft then drops from 1,000,000 to 672,320.
+            Dim iByteEnd As Long = bytesPart - 1
 
             While (numBytesLeft > 0)
 
@@ -1054,6 +1054,8 @@ Public Class clsOneDrive
                         '  "nextExpectedRanges": ["327680-655359" ]
                         ' ... member...
                         Dim nextRange As String = jResp2.StringOf("nextExpectedRanges").Replace("[", "").Replace("]", "").Replace("""", "")
+                        ' An open range such as "327680-" runs to the last byte.
+                        If nextRange.EndsWith("-") Then nextRange = nextRange & nTotalBytes
 
                         ' The next start comes from the server's nextExpectedRanges, not from a
                         ' local counter, so the loop resumes wherever the session says data is
@@ -1064,11 +1066,10 @@ Public Class clsOneDrive
                         'Definir fin de iteración
                         If iByteStart + bytesPart <= CDbl(nextRange.Split(New [Char]() {"-"})(1)) Then
 
-                            ' A part ends bytesPart past its start unless the expected range ends
-                            ' sooner, in which case the range end is used. With start 327680 and
-                            ' range "327680-655359", 655360 is past 655359, so the end becomes
-                            ' 655359.
-                            iByteEnd = iByteStart + bytesPart
+                            ' A part holds bytesPart bytes unless the expected range ends sooner,
+                            ' in which case the range end is used. With start 327680 and range
+                            ' "327680-700000" the end is 655359.
+                            iByteEnd = iByteStart + bytesPart - 1
 
                         Else
 

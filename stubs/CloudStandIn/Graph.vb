@@ -1,4 +1,4 @@
-' Stand-in for the Microsoft Graph drive (/v1.0/me/drive) as clsOneDrive calls it: items by path or id, children, content (302 download), upload sessions, move, copy, delete, share links, search; stored as a folder tree under data/onedrive.
+' Stand-in for the Microsoft Graph drive (/v1.0/me/drive) as clsOneDrive calls it: items by path or id, children, content (302 download), upload sessions (pre-authenticated, fragments in 320 KiB steps), move, copy, delete, share links, search; stored as a folder tree under data/onedrive.
 Imports System.Text.RegularExpressions
 
 Friend Module Graph
@@ -140,9 +140,15 @@ Friend Module Graph
 
     Private Function UploadChunk(rq As Request, sid As String) As Reply
         If Not uploads.ContainsKey(sid) Then Return NotFound()
+        ' The session URL is pre-authenticated: a bearer token sent to it is refused.
+        If rq.Headers.ContainsKey("Authorization") Then Return Json(401, New JObject From {{"error", New JObject From {{"code", "unauthenticated"}}}})
         Dim u = uploads(sid)
-        u.Data.Write(rq.Body, 0, rq.Body.Length)
         Dim total = Regex.Match(If(rq.Headers.ContainsKey("Content-Range"), rq.Headers("Content-Range"), ""), "/(\d+)$")
+        ' Every fragment but the last must be a multiple of 320 KiB.
+        If total.Success AndAlso u.Data.Length + rq.Body.Length < CLng(total.Groups(1).Value) AndAlso rq.Body.Length Mod 327680 <> 0 Then
+            Return Json(400, New JObject From {{"error", New JObject From {{"code", "invalidRange"}}}})
+        End If
+        u.Data.Write(rq.Body, 0, rq.Body.Length)
         If total.Success AndAlso u.Data.Length < CLng(total.Groups(1).Value) Then
             Return Json(202, New JObject From {{"nextExpectedRanges", New JArray(u.Data.Length & "-")}})
         End If

@@ -35,17 +35,21 @@ Public Class NubeTests
         Assert.True(s3.CrearDirectorio("", "Docs"))
         s3.GuardarFichero(a, "Docs\a.txt")
         s3.GuardarFichero(b, "Docs\b.txt")
-        Assert.Equal({"a.txt", "b.txt"}, Ficheros(s3.getDir("Docs", "")))
+        ' A subfolder named as its folder, holding a file that a filter's ending leaves out.
+        s3.GuardarFichero(a, "Docs\Docs\a.pdf")
+        Assert.Equal({"a.txt", "b.txt", "Docs/"}, Ficheros(s3.getDir("Docs", "")))
+        Assert.Empty(Ficheros(s3.getDir("Docs\Docs", "*.txt")))
         Assert.Equal(a, s3.DescargarFichero("Docs\a.txt"))
         Dim local = Path.Combine(Nube.Datos(), "b_bajado.txt")
         s3.DescargarFichero("Docs\b.txt", local)
         Assert.Equal("segundo", File.ReadAllText(local))
         Assert.True(s3.CopiarFichero("Docs\a.txt", "Docs\copia de a.txt"))
         s3.CambiarNombreFichero("Docs\b.txt", "Docs\c.txt")
-        Assert.Equal({"a.txt", "c.txt", "copia de a.txt"}, Ficheros(s3.getDir("Docs", "")))
+        Assert.Equal({"a.txt", "c.txt", "copia de a.txt", "Docs/"}, Ficheros(s3.getDir("Docs", "")))
         s3.RenombrarCarpeta("Docs", "Archivo")
         Assert.False(s3.ExisteDirectorio("Docs"))
         Assert.Equal(a, s3.DescargarFichero("Archivo\copia de a.txt"))
+        Assert.Equal(a, s3.DescargarFichero("Archivo\Docs\a.pdf"))
         ' A missing key: the size lookup (HEAD) gets 404 and throws before any download.
         Assert.Throws(Of Exception)(Function() s3.DescargarFichero("Archivo\b.txt"))
         s3.BorrarFichero("Archivo\a.txt")
@@ -102,6 +106,8 @@ Public Class NubeTests
         o.GuardarFichero(a, "Docs/a.txt")
         o.GuardarFichero(b, "Docs/b.txt")
         Assert.NotEqual("", o.CrearDirectorio("Docs", "Archivo"))
+        o.CrearDirectorio("/", "Raiz")
+        Assert.True(o.BorrarDirOrFile("/Raiz"))
         Dim lista = o.LTDir("Docs", "")
         Assert.Equal({"a.txt", "Archivo", "b.txt"}, Ficheros(lista))
         Assert.Equal("text/plain", lista.Tables(0).Select("FICHERO = 'a.txt'")(0)("EXTENSION"))
@@ -117,7 +123,7 @@ Public Class NubeTests
     <Fact>
     Public Sub FicherosGrandesEnTrozos()
         Dim grande = Path.Combine(Nube.Datos(), "grande.bin")
-        File.WriteAllBytes(grande, Enumerable.Range(0, 5 * 1024 * 1024 + 1000).Select(Function(i) CByte(i Mod 253)).ToArray())
+        File.WriteAllBytes(grande, Enumerable.Range(0, 5 * 1024 * 1024 + 1).Select(Function(i) CByte(i Mod 253)).ToArray())
         Dim bajado = grande & ".bajado"
         Dim s3 = NuevoS3()
         s3.GuardarFicheroStream(grande, "Grandes\g.bin")
@@ -132,5 +138,8 @@ Public Class NubeTests
         File.Delete(bajado)
         o.DescargarFicheroStream(bajado, "Grandes/g.bin")
         Assert.Equal(File.ReadAllBytes(grande), File.ReadAllBytes(bajado))
+        ' An array over 4000 KiB goes through the upload session too.
+        o.GuardarFichero(File.ReadAllBytes(grande), "Grandes/g2.bin")
+        Assert.Equal(File.ReadAllBytes(grande), o.DescargarFichero("Grandes/g2.bin"))
     End Sub
 End Class
